@@ -349,6 +349,64 @@ Public Class FT232R
         End If
     End Function
 
+    ''' <summary>
+    ''' Opens the adapter at USBPort and keeps its EEPROM in OrginalFTEEPROM. Where the template's
+    ''' description, serial number or CBUS clock outputs differ from the adapter's, they are written
+    ''' through LastFTEEPROM and the adapter is opened again. Then the pins are shown in the main
+    ''' window and the pin bytes are set. True when the adapter is open and set up.
+    ''' </summary>
+    Public Function Aktivate_Template(ByVal Entry As Tpl) As Boolean
+        Dim SCKBit As Byte = 0
+        If FT_Open(USBPort) = False Then Return False
+        FT_Device.ReadFT232REEPROM(OrginalFTEEPROM)
+        FT_Device.ReadFT232REEPROM(LastFTEEPROM)
+        ReProg = LastFTEEPROM.Description <> Entry.FT232RBeschreibung Or LastFTEEPROM.SerialNumber <> Entry.FT232RSeriennummer
+        LastFTEEPROM.Description = Entry.FT232RBeschreibung
+        LastFTEEPROM.SerialNumber = Entry.FT232RSeriennummer
+        SetCbus(Entry.CLK6, FTD2XX_NET.FTDI.FT_CBUS_OPTIONS.FT_CBUS_CLK6)
+        SetCbus(Entry.CLK12, FTD2XX_NET.FTDI.FT_CBUS_OPTIONS.FT_CBUS_CLK12)
+        If ReProg = True Then
+            If FT_Device.WriteFT232REEPROM(LastFTEEPROM) <> FTD2XX_NET.FTDI.FT_STATUS.FT_OK Then Return False
+            If FT_Open(USBPort) = False Then Return False
+        End If
+        FT_Description = LastFTEEPROM.Description
+
+        AVR_FTDI.MISO_z.Text = Entry.MISO
+        AVR_FTDI.MOSI_z.Text = Entry.MOSI
+        AVR_FTDI.SCK_z.Text = Entry.SCK
+        AVR_FTDI.Reset_z.Text = Entry.Reset
+        AVR_FTDI.VCC_z.Text = Entry.VCC
+        AVR_FTDI.CLK6_z.Text = Entry.CLK6
+        AVR_FTDI.CLK12_z.Text = Entry.CLK12
+
+        ' Power goes on while RESET and SCK are low.
+        AT_MISO = 0 : AT_MOSI = 0 : AT_Reset_Leaf = 0 : AT_PowerOn = 0
+        For i = 0 To 7
+            If Pins(i).Name = Entry.MISO Then AT_MISO = 2 ^ i
+            If Pins(i).Name = Entry.MOSI Then AT_MOSI = 2 ^ i
+            If Pins(i).Name = Entry.Reset Then AT_Reset_Leaf = 2 ^ i
+            If Pins(i).Name = Entry.VCC Then AT_PowerOn = 2 ^ i
+            If Pins(i).Name = Entry.SCK Then SCKBit = 2 ^ i
+        Next i
+        AT_SCK_Low = AT_PowerOn
+        AT_SCK_High = AT_PowerOn + SCKBit
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Sets the CBUS pin that PinName names ("CBUS0" to "CBUS4"; "Optional" names none) to Opt in
+    ''' LastFTEEPROM, and marks ReProg where that changes it.
+    ''' </summary>
+    Private Sub SetCbus(ByVal PinName As String, ByVal Opt As Byte)
+        Select Case PinName
+            Case "CBUS0" : If LastFTEEPROM.Cbus0 <> Opt Then LastFTEEPROM.Cbus0 = Opt : ReProg = True
+            Case "CBUS1" : If LastFTEEPROM.Cbus1 <> Opt Then LastFTEEPROM.Cbus1 = Opt : ReProg = True
+            Case "CBUS2" : If LastFTEEPROM.Cbus2 <> Opt Then LastFTEEPROM.Cbus2 = Opt : ReProg = True
+            Case "CBUS3" : If LastFTEEPROM.Cbus3 <> Opt Then LastFTEEPROM.Cbus3 = Opt : ReProg = True
+            Case "CBUS4" : If LastFTEEPROM.Cbus4 <> Opt Then LastFTEEPROM.Cbus4 = Opt : ReProg = True
+        End Select
+    End Sub
+
     Public Sub LoadTpl()
         Dim BufTpl As New Tpl
         ' This must stay the first item, because B_Aktiviren_Click treats index 0 as a new

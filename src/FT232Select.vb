@@ -78,6 +78,7 @@ Public Class FT232Select
                 End If
             End If
         Next
+        FT232R.USBPort = ftdiDeviceList(SelectDev).LocId
         TempDes = ftdiDeviceList(SelectDev).Description
         TempSer = ftdiDeviceList(SelectDev).SerialNumber
         FT_Description_Dev.Text = ftdiDeviceList(SelectDev).Description
