@@ -11,7 +11,7 @@ Friend Module Session
         "FT232RSeriennummer = A6000001" & vbCrLf & "MISO = RXD (D1)" & vbCrLf & "MOSI = TXD (D0)" & vbCrLf &
         "SCK = RTS (D2)" & vbCrLf & "Reset = DTR (D4)" & vbCrLf & "VCC = Optional" & vbCrLf & "CLK6 = Optional" & vbCrLf &
         "CLK12 = Optional" & vbCrLf & "Reconfig = False" & vbCrLf
-    Private Started As Boolean
+    Public Started As Boolean
 
     Public ReadOnly Property Main As AVR_FTDI
         Get
@@ -47,6 +47,7 @@ Friend Module Session
     ''' </summary>
     Public Sub Connect(Optional ByVal Name As String = "Std")
         Start()
+        Run(Sub() Main.Show())
         Run(Sub() If Main.AVRLinesOff.Visible Then Main.AVRLinesOff.PerformClick())
         Fill(Sub(F)
                  Forms.FT232R.CB_Template.Text = Name
