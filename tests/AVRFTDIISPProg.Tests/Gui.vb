@@ -11,6 +11,7 @@ Friend Module Gui
     Private Host As Control
     Private ReadOnly Replies As New Queue(Of KeyValuePair(Of Boolean, Action(Of Form)))
     Private ReadOnly Seen As New HashSet(Of Form)
+    Private ReadOnly Waiting As New Dictionary(Of Form, Integer)
     Public ReadOnly Messages As New List(Of String)
 
     Public ReadOnly Property Forms As Global.AVR_FTDI_ISP_Prog.My.MyProject.MyForms
@@ -33,7 +34,7 @@ Friend Module Gui
                     Failure = ex
                 End Try
             End Sub))
-        If Not Finished.AsyncWaitHandle.WaitOne(120000) Then Throw New TimeoutException("UI blockiert")
+        If Not Finished.AsyncWaitHandle.WaitOne(120000) Then Diagnostics.Process.Start("import", "-window root /tmp/ui-timeout.png").WaitForExit() : Throw New TimeoutException("UI blockiert")
         If Failure IsNot Nothing Then Throw New TargetInvocationException(Failure)
     End Sub
 
@@ -94,11 +95,14 @@ Friend Module Gui
              End Sub)
     End Sub
 
-    Public Function Pending() As Integer
+    ''' <summary>
+    ''' Drops the replies a failed step left unused.
+    ''' </summary>
+    Public Sub Forget()
         SyncLock Replies
-            Return Replies.Count
+            Replies.Clear()
         End SyncLock
-    End Function
+    End Sub
 
     Private Function Find(Of T As Control)(ByVal Parent As Control, ByVal Test As Func(Of T, Boolean)) As T
         For Each C As Control In Parent.Controls
@@ -143,8 +147,14 @@ Friend Module Gui
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
         Dim Open(Application.OpenForms.Count - 1) As Form
         CType(Application.OpenForms, System.Collections.ICollection).CopyTo(Open, 0)
-        Dim F As Form = Open.LastOrDefault(Function(X) X.Modal AndAlso X.Visible AndAlso Not Seen.Contains(X))
+        ' Mono keeps a file dialog's form for its next showing, so the active window comes first.
+        Dim F As Form = Form.ActiveForm
+        If F Is Nothing OrElse Not F.Modal OrElse Seen.Contains(F) Then F = Open.LastOrDefault(Function(X) X.Modal AndAlso X.Visible AndAlso Not Seen.Contains(X))
         If F Is Nothing Then Exit Sub
+        ' A window is answered once it has settled (a file dialog fills its boxes after showing).
+        Waiting(F) = If(Waiting.ContainsKey(F), Waiting(F) + 1, 1)
+        If Waiting(F) < 4 Then Exit Sub
+        Waiting.Remove(F)
         Dim Handler As Action(Of Form) = Nothing
         SyncLock Replies
             If Replies.Count > 0 AndAlso Replies.Peek().Key = IsMessage(F) Then Handler = Replies.Dequeue().Value
@@ -154,7 +164,8 @@ Friend Module Gui
             If Handler Is Nothing Then Handler = Sub(M) MessageButtons(M).First(Function(B) B IsNot Nothing).PerformClick()
         End If
         If Handler Is Nothing Then Exit Sub
-        Seen.Add(F)
+        ' Dialogs are shown again as the same instance, message boxes are new ones.
+        If IsMessage(F) Then Seen.Add(F)
         Host.BeginInvoke(Handler, F)
     End Sub
 End Module
