@@ -281,7 +281,7 @@ Public Class FT232R
                 MsgBox("Ohne Name kann das Template nicht gespeichert werden !")
                 Exit Sub
             Else
-                CB_Template.SelectedText = Name
+                CB_Template.SelectedIndex = CB_Template.FindStringExact(Name)
                 If CB_Template.SelectedIndex = -1 Then
                     CB_Template.Items.Add(Name)
                     CB_Template.Text = Name
