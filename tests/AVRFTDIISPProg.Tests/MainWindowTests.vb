@@ -158,9 +158,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub EraseBlanksFlash()
         Unlock()
-        Load(Function(M) M.FLASH_open, Put(Files, "erase.hex", FlashHex(&H1234)))
-        Run(Sub() Main.AVREras.PerformClick())
-        Run(Sub() Main.AVR_FLASHwrite.PerformClick())
+        EraseAndWrite("erase.hex", &H1234)
         Run(Sub() Main.AVREras.PerformClick())
         Run(Sub() Main.AVR_FLASHread.PerformClick())
         Assert.Contains("ATmega8 ist gelöscht !!!", InfoText())
@@ -171,9 +169,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub ReadFlashFillsBufferAndDump()
         Unlock()
-        Load(Function(M) M.FLASH_open, Put(Files, "read.hex", FlashHex(&H4711)))
-        Run(Sub() Main.AVREras.PerformClick())
-        Run(Sub() Main.AVR_FLASHwrite.PerformClick())
+        EraseAndWrite("read.hex", &H4711)
         Load(Function(M) M.FLASH_open, Put(Files, "other.hex", FlashHex(&H1)))
         Run(Sub() Main.AVR_FLASHread.PerformClick())
         Assert.Equal(&H4711, CInt(ATMEL_ISP.AVR.FLASHBuffer(3)))
@@ -220,9 +216,7 @@ Public Class MainWindowTests
     <Fact>
     Public Sub WriteFlashVerifies()
         Unlock()
-        Load(Function(M) M.FLASH_open, Put(Files, "write.hex", FlashHex(&H1357)))
-        Run(Sub() Main.AVREras.PerformClick())
-        Run(Sub() Main.AVR_FLASHwrite.PerformClick())
+        EraseAndWrite("write.hex", &H1357)
         Assert.Contains("64Byte in ", InfoText())
         Assert.DoesNotContain("Fehler", InfoText())
         Run(Sub() Main.AVR_FLASHread.PerformClick())
@@ -234,18 +228,14 @@ Public Class MainWindowTests
     <Fact>
     Public Sub WriteFlashMismatchStops()
         Unlock()
-        Load(Function(M) M.FLASH_open, Put(Files, "first.hex", FlashHex(&H4711)))
-        Run(Sub() Main.AVREras.PerformClick())
-        Run(Sub() Main.AVR_FLASHwrite.PerformClick())
+        EraseAndWrite("first.hex", &H4711)
         Load(Function(M) M.FLASH_open, Put(Files, "second.hex", FlashHex(&H4712)))
         Run(Sub() Main.AVR_FLASHwrite.PerformClick())
         Assert.Contains("!!! Fehler beim Schreiben auf !!!3", InfoText())
 
         WithDescription("FLASHblock = 32", "FLASHblock = 0",
             Sub()
-                Load(Function(M) M.FLASH_open, Put(Files, "words.hex", FlashHex(&H4711)))
-                Run(Sub() Main.AVREras.PerformClick())
-                Run(Sub() Main.AVR_FLASHwrite.PerformClick())
+                EraseAndWrite("words.hex", &H4711)
                 Assert.EndsWith("!!! Fehler beim Schreiben !!!", InfoText().TrimEnd())
             End Sub)
     End Sub
@@ -305,6 +295,34 @@ Public Class MainWindowTests
         Assert.True(Read(Function() Main.AVR_Fuses.Visible))
     End Sub
 
+    ' Job 22: the links hand their URL to the system (Process.Start). Mono first looks for the
+    ' URL as a program path from the current folder; a script planted there records the call.
+    <Fact>
+    Public Sub LinksHandTheirUrlToTheSystem()
+        Start()
+        Dim Folder As String = Environment.CurrentDirectory
+        Dim Urls As String() = {"http://www.vendor.example", "http://www.vendor.example/download/AVR_FTDI_ISP-Prog.zip"}
+        Try
+            For Each Link As Integer In {1, 2}
+                Dim Here As String = Path.Combine(Files, "link" & Link)
+                Dim Target As String = Path.GetFullPath(Path.Combine(Here, Urls(Link - 1).Replace("//", "/")))
+                Directory.CreateDirectory(Path.GetDirectoryName(Target))
+                File.WriteAllText(Target, "#!/bin/sh" & vbLf & "echo ""$0"" > '" & Here & "/opened'" & vbLf)
+                Diagnostics.Process.Start("chmod", "+x '" & Target & "'").WaitForExit()
+                Environment.CurrentDirectory = Here
+                Run(Sub()
+                        Dim Label As LinkLabel = If(Link = 1, Main.LinkLabel1, Main.LinkLabel2)
+                        Label.GetType().GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                            Invoke(Label, {New LinkLabelLinkClickedEventArgs(Label.Links(0))})
+                    End Sub)
+                Assert.True(Launch.WaitFor(Function() File.Exists(Here & "/opened"), 10))
+                Assert.Equal(Here & "/" & Urls(Link - 1), File.ReadAllText(Here & "/opened").Trim())
+            Next
+        Finally
+            Environment.CurrentDirectory = Folder
+        End Try
+    End Sub
+
     ' Job 23 (and Aktivate_Template with Reconfig): a template whose description differs
     ' reprograms the adapter; closing the main window restores the fuses and the adapter's EEPROM,
     ' and closes the port.
@@ -326,6 +344,15 @@ Public Class MainWindowTests
         Assert.Equal(&HE1, CInt(ATMEL_ISP.AT_FLowBit_Last))
         Assert.False(ATMEL_ISP.FT_Device.IsOpen)
         Assert.Equal(Adapter1, Devices()(0))
+    End Sub
+
+    ''' <summary>
+    ''' Loads a .hex with the fourth word First, erases the chip and writes the flash buffer.
+    ''' </summary>
+    Private Shared Sub EraseAndWrite(ByVal Name As String, ByVal First As Integer)
+        Load(Function(M) M.FLASH_open, Put(Files, Name, FlashHex(First)))
+        Run(Sub() Main.AVREras.PerformClick())
+        Run(Sub() Main.AVR_FLASHwrite.PerformClick())
     End Sub
 
     ''' <summary>
