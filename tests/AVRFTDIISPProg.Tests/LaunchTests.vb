@@ -56,6 +56,8 @@ Public Class LaunchTests
             Dim Association As String = Run.HomeDir & "/.mono/registry/CurrentUser/software/microsoft/windows/currentversion/explorer/fileexts/.fuses"
             Assert.Contains("AVR FTDI ISP-Prog.exe", File.ReadAllText(Association & "/values.xml"))
             Assert.Contains("Applications\AVR FTDI ISP-Prog.exe", File.ReadAllText(Association & "/userchoice/values.xml"))
+            Assert.Contains("&quot;" & Run.Folder & "\AVR FTDI ISP-Prog.exe&quot; &quot;%1&quot;",
+                            File.ReadAllText("/etc/mono/registry/ClassesRoot/applications/avr ftdi isp-prog.exe/shell/open/command/values.xml"))
         End Using
     End Sub
 
