@@ -34,7 +34,7 @@ Friend Module Gui
                     Failure = ex
                 End Try
             End Sub))
-        If Not Finished.AsyncWaitHandle.WaitOne(120000) Then Diagnostics.Process.Start("import", "-window root /tmp/ui-timeout.png").WaitForExit() : Throw New TimeoutException("UI blockiert")
+        If Not Finished.AsyncWaitHandle.WaitOne(120000) Then Throw New TimeoutException("UI blockiert")
         If Failure IsNot Nothing Then Throw New TargetInvocationException(Failure)
     End Sub
 
