@@ -101,22 +101,6 @@ Friend Class Launch
         Click("Aktiviren")
     End Sub
 
-    ''' <summary>
-    ''' Waits until Condition holds, read failures counting as not yet; False after the timeout.
-    ''' </summary>
-    Public Shared Function WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 60) As Boolean
-        Dim Limit As Date = Now.AddSeconds(Seconds)
-        Do
-            Try
-                If Condition() Then Return True
-            Catch ex As IOException
-            Catch ex As IndexOutOfRangeException
-            End Try
-            Thread.Sleep(200)
-        Loop While Now < Limit
-        Return False
-    End Function
-
     Public Function Ended(Optional ByVal Seconds As Integer = 60) As Boolean
         Return Program.WaitForExit(Seconds * 1000)
     End Function

@@ -315,7 +315,7 @@ Public Class MainWindowTests
                         Label.GetType().GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
                             Invoke(Label, {New LinkLabelLinkClickedEventArgs(Label.Links(0))})
                     End Sub)
-                Assert.True(Launch.WaitFor(Function() File.Exists(Here & "/opened"), 10))
+                Assert.True(WaitFor(Function() File.Exists(Here & "/opened"), 10))
                 Assert.Equal(Here & "/" & Urls(Link - 1), File.ReadAllText(Here & "/opened").Trim())
             Next
         Finally
