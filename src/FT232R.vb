@@ -49,9 +49,7 @@ Public Class FT232R
         Next
         If CB_Devices.Items.Count = 0 Then
             MsgBox("Es kann kein FT232R gefunden werden !" & vbCrLf & "Bitte Hardware prüfen !")
-            Me.Close()
-            AVR_FTDI.Close()
-            Exit Sub
+            End
         Else
         End If
         ' If no entry matches the last description, the first FT232R found is preselected.
@@ -350,15 +348,19 @@ Public Class FT232R
     End Function
 
     ''' <summary>
-    ''' Opens the adapter at USBPort and keeps its EEPROM in OrginalFTEEPROM. Where the template's
-    ''' description, serial number or CBUS clock outputs differ from the adapter's, they are written
-    ''' through LastFTEEPROM and the adapter is opened again. Then the pins are shown in the main
-    ''' window and the pin bytes are set. True when the adapter is open and set up.
+    ''' Opens the adapter at USBPort and keeps its EEPROM in OrginalFTEEPROM, unless it still reads
+    ''' as LastFTEEPROM left it: then this run has set it up already and its first EEPROM is kept.
+    ''' Where the template's description, serial number or CBUS clock outputs differ from the
+    ''' adapter's, they are written through LastFTEEPROM and the adapter is opened again. Then the
+    ''' pins are shown in the main window and the pin bytes are set. True when the adapter is open
+    ''' and set up.
     ''' </summary>
     Public Function Aktivate_Template(ByVal Entry As Tpl) As Boolean
         Dim SCKBit As Byte = 0
+        Dim Adapter As New FTD2XX_NET.FTDI.FT232R_EEPROM_STRUCTURE()
         If FT_Open(USBPort) = False Then Return False
-        FT_Device.ReadFT232REEPROM(OrginalFTEEPROM)
+        FT_Device.ReadFT232REEPROM(Adapter)
+        If Adapter.Description <> LastFTEEPROM.Description Or Adapter.SerialNumber <> LastFTEEPROM.SerialNumber Then FT_Device.ReadFT232REEPROM(OrginalFTEEPROM)
         FT_Device.ReadFT232REEPROM(LastFTEEPROM)
         ReProg = LastFTEEPROM.Description <> Entry.FT232RBeschreibung Or LastFTEEPROM.SerialNumber <> Entry.FT232RSeriennummer
         LastFTEEPROM.Description = Entry.FT232RBeschreibung
@@ -491,16 +493,16 @@ Public Class FT232R
 
     Private Sub FT232R_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         ' If FT_Description is still empty here, the previous adapter is reopened by description.
-        ' The main window closes if that fails or there was no previous adapter.
+        ' The program ends if that fails or there was no previous adapter.
         If FT_Description = "" Then
             If LastDescription <> "" Then
                 FT_Description = LastDescription
                 If FTD2XX_NET.FTDI.FT_STATUS.FT_OK <> FT_Device.OpenByDescription(FT_Description) Then
                     FT_Description = ""
-                    AVR_FTDI.Close()
+                    End
                 End If
             Else
-                AVR_FTDI.Close()
+                End
             End If
         End If
     End Sub

@@ -8,7 +8,7 @@ Public Class FT232Select
 
     Public Sub FT232R_Check()
         ' Texit stays True unless Button1 or Button2 clears it, so closing this form any other way
-        ' also closes the main application.
+        ' ends the program.
         Texit = True
         FT_Description_Fuses.Text = FT232R.OpendDescription
         FT_Serial_fuses.Text = FT232R.TplEntry.FT232RSeriennummer
@@ -44,8 +44,7 @@ Public Class FT232Select
         Else
             ' With no FT232R connected the dialog is never shown.
             MsgBox("Es kann kein FT232R gefunden werden !" & vbCrLf & "Bitte Hardware prüfen !")
-            AVR_FTDI.Close()
-            Exit Sub
+            End
         End If
         zs = InStr(CB_Devices.Text, "Dev_", CompareMethod.Binary)
         Dim zx = InStr(CB_Devices.Text, " USB_", CompareMethod.Binary)
@@ -62,7 +61,7 @@ Public Class FT232Select
 
     Private Sub FT232Select_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         If Texit Then
-            AVR_FTDI.Close()
+            End
         End If
     End Sub
 

@@ -163,6 +163,31 @@ Public Class LaunchTests
         End Using
     End Sub
 
+    ' Job 26: "Abbrechen" in the adapter dialog without a previous adapter ends the program.
+    <Fact>
+    Public Sub CancelWithoutAdapterEndsProgram()
+        Using Run As New Launch()
+            Run.Start()
+            Run.Click("Abbrechen")
+            Assert.True(Run.Ended(), Run.Errors.ToString())
+            Assert.False(File.Exists(Run.TargetFile))
+        End Using
+    End Sub
+
+    ' Job 28: the project's adapter is there twice; "Komplet Abbrechen" in the adapter choice ends
+    ' the program before anything reaches the target.
+    <Fact>
+    Public Sub CompleteCancelEndsProgram()
+        Using Run As New Launch()
+            Put(Run.Folder, "p/blink.aps", Aps("ATmega8"))
+            Put(Run.Folder, "p/blink.hex", FlashHex(&H1234))
+            Run.StartWith("FT232R USB UART;FT232R USB UART", Put(Run.Folder, "p/blink.fuses", Fuses("Std", "E1")))
+            Run.Click("Komplet Abbrechen")
+            Assert.True(Run.Ended(), Run.Errors.ToString())
+            Assert.False(File.Exists(Run.TargetFile))
+        End Using
+    End Sub
+
     ' Job 27: without an FT232R the program says so and closes.
     <Fact>
     Public Sub NoAdapterClosesProgram()

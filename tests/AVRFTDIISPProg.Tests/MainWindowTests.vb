@@ -346,6 +346,16 @@ Public Class MainWindowTests
         Assert.Equal(Adapter1, Devices()(0))
     End Sub
 
+    ' Jobs 8 and 23: the adapter that a Reconfig template reprogrammed, chosen and activated
+    ' again, still gets its first EEPROM back on closing.
+    <Fact>
+    Public Sub ReselectedAdapterIsRestoredToItsFirstEEPROM()
+        Connect("Reconf")
+        Connect("Reconf")
+        Run(Sub() Main.Close())
+        Assert.Equal(Adapter1, Devices()(0))
+    End Sub
+
     ''' <summary>
     ''' Loads a .hex with the fourth word First, erases the chip and writes the flash buffer.
     ''' </summary>
