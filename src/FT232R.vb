@@ -360,7 +360,7 @@ Public Class FT232R
         Dim Adapter As New FTD2XX_NET.FTDI.FT232R_EEPROM_STRUCTURE()
         If FT_Open(USBPort) = False Then Return False
         FT_Device.ReadFT232REEPROM(Adapter)
-        If Adapter.Description <> LastFTEEPROM.Description Or Adapter.SerialNumber <> LastFTEEPROM.SerialNumber Then FT_Device.ReadFT232REEPROM(OrginalFTEEPROM)
+        If Adapter.Description <> LastFTEEPROM.Description Or Adapter.SerialNumber <> LastFTEEPROM.SerialNumber Then OrginalFTEEPROM = Adapter
         FT_Device.ReadFT232REEPROM(LastFTEEPROM)
         ReProg = LastFTEEPROM.Description <> Entry.FT232RBeschreibung Or LastFTEEPROM.SerialNumber <> Entry.FT232RSeriennummer
         LastFTEEPROM.Description = Entry.FT232RBeschreibung
