@@ -415,12 +415,12 @@ Module ATMEL_ISP
         End If
 
         For Block16 As Integer = 0 To (CInt(AVR.FLASH - 1)) >> 16
-            If AVR.FLASH > 65536 Then AT_Add_Command(AT_Load_Ext_Adr_Byte + Block16 * 256, OutBufferPointer)
-
             For Block32k As Integer = 0 To Höhe - 1
 
                 OutBufferPointer = 0
                 InBufferPointer = 0
+                ' Each chunk starts with the extended address, and its answer is skipped below.
+                If AVR.FLASH > 65536 Then AT_Add_Command(AT_Load_Ext_Adr_Byte + Block16 * 256, OutBufferPointer)
                 For Z = 0 To 255
                     ' The high byte is queued before the low byte for each word. Block32k × 65536
                     ' puts the chunk number in bits 16..23 and Z × 256 puts the offset in bits
@@ -429,16 +429,17 @@ Module ATMEL_ISP
                     AT_Add_Command(AT_Read_Program_Memory_Low + (Block32k * 65536 + Z * 256), OutBufferPointer)
                 Next
                 AT_CommandEx(OutBufferPointer)
+                If AVR.FLASH > 65536 Then AT_Get_Next_Answer(InBufferPointer)
 
                 'Auswertung
                 For Z = 0 To 255
                     ' VB evaluates operands left to right, so the first call here takes the
                     ' high-byte answer queued first.
-                    AVR.FLASHBuffer(Block32k * 256 + Z) = CUShort(AT_Get_Next_Answer(InBufferPointer) * 256 + AT_Get_Next_Answer(InBufferPointer))
+                    AVR.FLASHBuffer(Block16 * 65536 + Block32k * 256 + Z) = CUShort(AT_Get_Next_Answer(InBufferPointer) * 256 + AT_Get_Next_Answer(InBufferPointer))
                 Next
                 AVR_FTDI.Fortschritt.Value = CInt(Block16 * 256 + Block32k + 1)
 
-                DumpFlash(Block32k * 256, 255, AVR.FLASHBuffer)
+                DumpFlash(Block16 * 65536 + Block32k * 256, 255, AVR.FLASHBuffer)
             Next
         Next
 
@@ -2194,7 +2195,7 @@ Module ATMEL_ISP
                         Checksum3B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 11, 2)))
                         AbsAdrH = AbsAdrH + Checksum1B + Checksum3B + Val("&H" & Mid(Dateiinhalt, AbsAdr + 13, 2))
 
-                        BasisAdr = Checksum1B * 8 + Checksum3B * 2048
+                        BasisAdr = Checksum1B * 2048 + Checksum3B * 8
 
 
                     Else
@@ -2326,7 +2327,7 @@ Module ATMEL_ISP
                         Checksum3B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 11, 2)))
                         AbsAdrH = AbsAdrH + Checksum1B + Checksum3B + Val("&H" & Mid(Dateiinhalt, AbsAdr + 13, 2))
 
-                        BasisAdr = Checksum1B * 16 + Checksum3B * 4096
+                        BasisAdr = Checksum1B * 4096 + Checksum3B * 16
                     Else
                         'Der Befehl wurde nicht erkannt.
                         Exit Do

@@ -29,6 +29,7 @@ Public Class AVR_FTDI
         AVR_EEPROMwrite.Visible = False
         EEPROMBufWrite.Visible = False
         AVRLinesOff.Visible = False
+        AVR_open.Visible = False
         InfoBox.AppendText(vbCrLf + "Neueinstellung gestartet !" + vbCrLf)
         InfoBox.ScrollToCaret()
         FT232R.ShowDialog()
@@ -80,7 +81,7 @@ Public Class AVR_FTDI
         End If
 
         reg.SetValue("Application", "AVR FTDI ISP-Prog.exe")
-        reg = reg.OpenSubKey("UserChoice", True)
+        reg = reg.CreateSubKey("UserChoice")
         reg.SetValue("Progid", "Applications\AVR FTDI ISP-Prog.exe")
         reg.Close()
 

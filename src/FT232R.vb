@@ -338,8 +338,8 @@ Public Class FT232R
             If AVR_FTDI.Fortschritt.Value < (AVR_FTDI.Fortschritt.Maximum - 1) Then AVR_FTDI.Fortschritt.Value = AVR_FTDI.Fortschritt.Value + 1
             AVR_FTDI.Refresh()
         Loop While FT_Device.OpenByLocation(CUInt(Port)) <> 0 And CTR <> 20
-        ' Once 20 rounds have passed the result is False and the dialog closes.
-        If CTR = 20 Then
+        ' If the port is still not open after 20 rounds, the result is False and the dialog closes.
+        If CTR = 20 And Not FT_Device.IsOpen Then
             MsgBox("!!!! Panischer Abbruch !!!!" & vbCrLf & "Der gewählte FT232R kann nicht geöffnet werden !" & vbCrLf & OpendDescription)
             FT_Open = False
             Me.Close()

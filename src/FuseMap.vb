@@ -306,9 +306,10 @@ Public Class FuseMap
 
     ''' <summary>
     ''' Like SetNewFuse, but it writes the Flash bytes and then checks that the chip still answers.
-    ''' Returns 0 when the readback matches. Returns 1 when a byte read back differently at AT_Speed
-    ''' and the chip still answers at AT_SecSpeed. Returns 2 when the chip did not answer and the
-    ''' lines were switched off. FuseOK_Click closes the dialog on 0 and 2 and keeps it open on 1.
+    ''' Returns 0 when the readback matches. Returns 1 when a byte read back differently after the
+    ''' write, or at the speed chosen in ComboBox1 while the chip still answers at AT_SecSpeed.
+    ''' Returns 2 when the chip did not answer and the lines were switched off. FuseOK_Click closes
+    ''' the dialog on 0 and 2 and keeps it open on 1.
     ''' </summary>
     Public Function SetFlashFuse() As Byte
         Dim FCount As UInt16
@@ -389,14 +390,14 @@ Public Class FuseMap
         End If
         ' # -------------------------------------------------------------------------------------------
 
-        If AT_LBit_Flash <> AT_LBit_Last Then MsgBox("! Fehler - Lock-Bits nicht programmierbar !") : Exit Function
-        ' Any mismatch ends the function here, before the power cycle and the speed test.
-        If AT_FLowBit_Flash <> AT_FLowBit_Last Then MsgBox("! Fehler - Fuse-Bits nicht programmierbar !") : Exit Function
-        If AT_FHighBit_Flash <> AT_FHighBit_Last Then MsgBox("! Fehler - HighFuse-Bits nicht programmierbar !") : Exit Function
-        If AT_FExtBit_Flash <> AT_FExtBit_Last Then MsgBox("! Fehler - ExtendedFuse-Bits nicht programmierbar !") : Exit Function
-
         'Baudrate verringern, wichtig !!
         FT_SetBaudRate(AT_SecSpeed)
+
+        If AT_LBit_Flash <> AT_LBit_Last Then MsgBox("! Fehler - Lock-Bits nicht programmierbar !") : Return 1
+        ' Any mismatch ends the function here with 1, before the power cycle and the speed test.
+        If AT_FLowBit_Flash <> AT_FLowBit_Last Then MsgBox("! Fehler - Fuse-Bits nicht programmierbar !") : Return 1
+        If AT_FHighBit_Flash <> AT_FHighBit_Last Then MsgBox("! Fehler - HighFuse-Bits nicht programmierbar !") : Return 1
+        If AT_FExtBit_Flash <> AT_FExtBit_Last Then MsgBox("! Fehler - ExtendedFuse-Bits nicht programmierbar !") : Return 1
 
         ' Check if device is reacting in slower tact
         AT_AllOff()
@@ -430,8 +431,8 @@ Public Class FuseMap
             MsgBox("Panic !!!")
         Else
             ' The chip answered at AT_SecSpeed. Next, test whether it also reads back correctly at
-            ' the chosen AT_Speed.
-            FT_SetBaudRate(AT_Speed)
+            ' the speed chosen in ComboBox1.
+            FT_SetBaudRate(ComboBox1.Text)
 
             FCount = 0
             FuseCount2Read = FCount
@@ -455,7 +456,7 @@ Public Class FuseMap
 
             If AVR.Flag(0) <> "" Then AT_Get_Next_AsLockByte(FuseCount2Read)
 
-            ' A mismatch at AT_Speed is taken to mean the chip is too slow for that speed.
+            ' A mismatch at the chosen speed is taken to mean the chip is too slow for it.
             If AT_LBit_Flash <> AT_LBit_Last Then Retval = 1
             If AT_FLowBit_Flash <> AT_FLowBit_Last Then Retval = 1
             If AT_FHighBit_Flash <> AT_FHighBit_Last Then Retval = 1

@@ -26,8 +26,8 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 2: as administrator the first start registers the .fuses association and two tools
-    ' in each AVR Studio; a second start adds none.
+    ' Job 2: as administrator the first start registers the .fuses association (its key there
+    ' already, without UserChoice) and two tools in each AVR Studio; a second start adds none.
     <Fact>
     Public Sub FirstStartRegistersOnce()
         Using Run As New Launch()
@@ -35,6 +35,8 @@ Public Class LaunchTests
             Dim Studio51 As String = Run.HomeDir & "/.mono/registry/CurrentUser/software/atmel/avrstudio51/5.1/external tools"
             Directory.CreateDirectory(Studio50)
             Directory.CreateDirectory(Studio51)
+            Dim Association As String = Run.HomeDir & "/.mono/registry/CurrentUser/software/microsoft/windows/currentversion/explorer/fileexts/.fuses"
+            Directory.CreateDirectory(Association)
             For Round As Integer = 1 To 2
                 Run.Start()
                 If Round = 1 Then
@@ -53,7 +55,6 @@ Public Class LaunchTests
                 Assert.Contains("$(ProjectDir) $(ProjectFileName) Clean", Values)
                 Assert.Contains(Run.Folder & "\AVR FTDI ISP-Prog.exe", Values)
             Next
-            Dim Association As String = Run.HomeDir & "/.mono/registry/CurrentUser/software/microsoft/windows/currentversion/explorer/fileexts/.fuses"
             Assert.Contains("AVR FTDI ISP-Prog.exe", File.ReadAllText(Association & "/values.xml"))
             Assert.Contains("Applications\AVR FTDI ISP-Prog.exe", File.ReadAllText(Association & "/userchoice/values.xml"))
             Assert.Contains("&quot;" & Run.Folder & "\AVR FTDI ISP-Prog.exe&quot; &quot;%1&quot;",

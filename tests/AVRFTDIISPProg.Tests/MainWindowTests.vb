@@ -114,7 +114,8 @@ Public Class MainWindowTests
     End Sub
 
     ' Jobs 10 and 20: "Fuses After Dialog >>" takes the boxes, Set and Close writes them and they
-    ' read back; "All Lines off" restores the final set once and offers "AVR öffnen" again.
+    ' read back; "All Lines off" restores the final set once and offers "AVR öffnen" again. A
+    ' lock bit the chip lacks does not read back: message, the dialog stays open, the speed kept.
     <Fact>
     Public Sub FlashFusesAreWrittenAndRestoredByAllLinesOff()
         OpenTarget()
@@ -135,6 +136,23 @@ Public Class MainWindowTests
         Assert.False(ATMEL_ISP.FT_FuseReprog)
         Assert.Equal(ATMEL_ISP.AT_SecSpeed, ATMEL_ISP.AT_Speed)
         Assert.True(Read(Function() Main.AVR_open.Visible And Main.Button1.Enabled))
+
+        WithDescription("LBit5 = BLB12", "LBit5 = BLB12" & vbLf & "LBit6 = LB6",
+            Sub()
+                Dim StillOpen As Boolean
+                Fill(Sub(F)
+                         Forms.FuseMap.LBit6.Checked = True
+                         Forms.FuseMap.FuseFlash.PerformClick()
+                         Forms.FuseMap.ComboBox1.Text = "1000"
+                         Forms.FuseMap.FuseOK.PerformClick()
+                         StillOpen = F.Visible
+                         F.Close()
+                     End Sub)
+                Run(Sub() Main.AVR_Fuses.PerformClick())
+                Assert.True(StillOpen)
+                Assert.Equal("! Fehler - Lock-Bits nicht programmierbar !", Messages.Last())
+                Assert.Equal(16, ATMEL_ISP.AT_Speed)
+            End Sub)
     End Sub
 
     ' Job 10, the speed check: below 500 kHz it asks, and Cancel keeps the dialog open.

@@ -7,8 +7,9 @@ Imports AVR_FTDI_ISP_Prog.Session
 ''' The rules the jobs rest on, through the program's own functions.
 ''' </summary>
 Public Class RuleTests
-    ' Intel HEX (jobs 14 to 19): written and read back the same; a bad checksum, a missing end
-    ' record and a file larger than the part are refused.
+    ' Intel HEX (jobs 14 to 19): written and read back the same; a segment record moves the data
+    ' (segment 0010h to word 80h); a bad checksum, a missing end record and a file larger than the
+    ' part are refused.
     <Fact>
     Public Sub IntelHexRoundTripAndRefusals()
         OpenTarget()
@@ -26,6 +27,9 @@ Public Class RuleTests
         Assert.True(Read(Function() ATMEL_ISP.Intel_ReadByte(Files & "/round.eep", BytesAgain)))
         Assert.Equal(Words, WordsAgain)
         Assert.Equal(Bytes, BytesAgain)
+        Dim Segment As String = Put(Files, "segment.hex", ":020000020010EC" & vbCrLf & ":020000003412B8" & vbCrLf & ":00000001FF" & vbCrLf)
+        Assert.True(Read(Function() ATMEL_ISP.Intel_ReadWord(Segment, WordsAgain)))
+        Assert.Equal(&H1234, CInt(WordsAgain(128)))
 
         For Each Bad As String In {FlashHex(&H1234).Replace("0C9434", "0C9435"), FlashHex(&H1234).Replace(":00000001FF", ""),
                                    ":041FFE0001020304D5" & vbCrLf & ":00000001FF" & vbCrLf}
