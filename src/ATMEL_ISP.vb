@@ -16,45 +16,45 @@ Module ATMEL_ISP
     ''' Callers add the address and data. The signature and calibration variants differ by 256, so
     ''' their index sits in bits 8..15.
     ''' </summary>
-    Public Const AT_Programming_Enable As Long = -1403846656
-    Public Const AT_Chip_Erase As Long = -1400897536
-    Public Const AT_Poll_RDYxBSY As Long = -268435456
+    Public Const AT_Programming_Enable As Long = &HAC530000
+    Public Const AT_Chip_Erase As Long = &HAC800000
+    Public Const AT_Poll_RDYxBSY As Long = &HF0000000
 
-    Public Const AT_Load_Ext_Adr_Byte As Long = 1291845632
+    Public Const AT_Load_Ext_Adr_Byte As Long = &H4D000000
 
-    Public Const AT_Load_Program_MemoryPage_Low As Long = 1073741824
-    Public Const AT_Load_Program_MemoryPage_High As Long = 1207959552
-    Public Const AT_Write_Program_Memory_Low As Long = 1073741824
-    Public Const AT_Write_Program_Memory_High As Long = 1207959552
-    Public Const AT_Load_EEPROM_MemoryPage As Long = -1056964608
+    Public Const AT_Load_Program_MemoryPage_Low As Long = &H40000000
+    Public Const AT_Load_Program_MemoryPage_High As Long = &H48000000
+    Public Const AT_Write_Program_Memory_Low As Long = &H40000000
+    Public Const AT_Write_Program_Memory_High As Long = &H48000000
+    Public Const AT_Load_EEPROM_MemoryPage As Long = &HC1000000
 
-    Public Const AT_Read_Program_Memory_Low As Long = 536870912
-    Public Const AT_Read_Program_Memory_High As Long = 671088640
-    Public Const AT_Read_EEPROM As Long = -1610612736
+    Public Const AT_Read_Program_Memory_Low As Long = &H20000000
+    Public Const AT_Read_Program_Memory_High As Long = &H28000000
+    Public Const AT_Read_EEPROM As Long = &HA0000000
 
-    Public Const AT_Signatur_0 As Long = 805306368
-    Public Const AT_Signatur_1 As Long = 805306624
-    Public Const AT_Signatur_2 As Long = 805306880
+    Public Const AT_Signatur_0 As Long = &H30000000
+    Public Const AT_Signatur_1 As Long = &H30000100
+    Public Const AT_Signatur_2 As Long = &H30000200
 
-    Public Const AT_Read_Fuse_bits As Long = 1342177280
-    Public Const AT_Read_Fuse_High_bits As Long = 1476919296
-    Public Const AT_Read_Extended_Fuse_Bits As Long = 1342701568
-    Public Const AT_Read_Lock_bits As Long = 1476395008
+    Public Const AT_Read_Fuse_bits As Long = &H50000000
+    Public Const AT_Read_Fuse_High_bits As Long = &H58080000
+    Public Const AT_Read_Extended_Fuse_Bits As Long = &H50080000
+    Public Const AT_Read_Lock_bits As Long = &H58000000
 
-    Public Const AT_Read_Calibration_Byte_0 As Long = 939524096
-    Public Const AT_Read_Calibration_Byte_1 As Long = 939524352
-    Public Const AT_Read_Calibration_Byte_2 As Long = 939524608
-    Public Const AT_Read_Calibration_Byte_3 As Long = 939524864
+    Public Const AT_Read_Calibration_Byte_0 As Long = &H38000000
+    Public Const AT_Read_Calibration_Byte_1 As Long = &H38000100
+    Public Const AT_Read_Calibration_Byte_2 As Long = &H38000200
+    Public Const AT_Read_Calibration_Byte_3 As Long = &H38000300
 
-    Public Const AT_Write_Program_MemoryPage As Long = 1275068416
+    Public Const AT_Write_Program_MemoryPage As Long = &H4C000000
 
-    Public Const AT_Write_EEPROM_MemoryPage As Long = -1040187392
-    Public Const AT_Write_EEPROM As Long = -1073741824
+    Public Const AT_Write_EEPROM_MemoryPage As Long = &HC2000000
+    Public Const AT_Write_EEPROM As Long = &HC0000000
 
-    Public Const AT_Write_Fuse_bits As Long = -1398800384
-    Public Const AT_Write_Fuse_High_bits As Long = -1398276096
-    Public Const AT_Write_Extended_Fuse_Bits As Long = -1398538240
-    Public Const AT_Write_Lock_bits As Long = -1394606080
+    Public Const AT_Write_Fuse_bits As Long = &HACA00000
+    Public Const AT_Write_Fuse_High_bits As Long = &HACA80000
+    Public Const AT_Write_Extended_Fuse_Bits As Long = &HACA40000
+    Public Const AT_Write_Lock_bits As Long = &HACE00000
 
     Public Const AT_4500microSecSpeed As Integer = 57
 
