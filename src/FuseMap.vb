@@ -221,7 +221,7 @@ Public Class FuseMap
         ' # ---------------- New Byte into Lock-Bits -----------------------------------------------------
         If AT_LBit_New <> AT_LBit_Last Then
             'Send Fuse-Command 
-            AT_Add_Command(&HACE00000 + AT_LBit_New, FCount)
+            AT_Add_Command(AT_Write_Lock_bits + AT_LBit_New, FCount)
             ' Wait
             AT_SCKPause(64, FCount)
         End If
@@ -230,7 +230,7 @@ Public Class FuseMap
         ' # ---------------- New Byte into Fuse-Bits (Low-Byte)  ----------------------------------------
         If AT_FLowBit_New <> AT_FLowBit_Last Then
             'Send Fuse-Command 
-            AT_Add_Command(&HACA00000 + AT_FLowBit_New, FCount)
+            AT_Add_Command(AT_Write_Fuse_bits + AT_FLowBit_New, FCount)
             ' Wait
             AT_SCKPause(64, FCount)
         End If
@@ -239,7 +239,7 @@ Public Class FuseMap
         ' # ---------------- New Byte into Fuse-Bits (High-Byte) ----------------------------------------
         If AT_FHighBit_New <> AT_FHighBit_Last Then
             'Send Fuse-Command
-            AT_Add_Command(&HACA80000 + AT_FHighBit_New, FCount)
+            AT_Add_Command(AT_Write_Fuse_High_bits + AT_FHighBit_New, FCount)
             ' Wait
             AT_SCKPause(64, FCount)
         End If
@@ -248,7 +248,7 @@ Public Class FuseMap
         ' # ---------------- New Byte into Fuse-Bits (Ext-Byte) -----------------------------------------
         If AT_FExtBit_New <> AT_FExtBit_Last Then
             'Send Fuse-Command
-            AT_Add_Command(&HACA40000 + AT_FExtBit_New, FCount)
+            AT_Add_Command(AT_Write_Extended_Fuse_Bits + AT_FExtBit_New, FCount)
             ' Wait
             AT_SCKPause(64, FCount)
         End If
@@ -264,29 +264,29 @@ Public Class FuseMap
         If FCount > 0 Then
             ' Same rule as in SetFlashFuse: this read order and these conditions must match the
             ' AT_Get_Next calls after the batch.
-            If AVR.Flag(8) <> "" Then AT_Add_Command(&H50000000, FCount)
-            If AVR.Flag(16) <> "" Then AT_Add_Command(&H58080000, FCount)
-            If AVR.Flag(24) <> "" Then AT_Add_Command(&H50080000, FCount)
-            If AVR.Flag(0) <> "" Then AT_Add_Command(&H58000000, FCount)
+            If AVR.Flag(AT_FLowBit0) <> "" Then AT_Add_Command(AT_Read_Fuse_bits, FCount)
+            If AVR.Flag(AT_FHighBit0) <> "" Then AT_Add_Command(AT_Read_Fuse_High_bits, FCount)
+            If AVR.Flag(AT_FExtBit0) <> "" Then AT_Add_Command(AT_Read_Extended_Fuse_Bits, FCount)
+            If AVR.Flag(AT_LBit0) <> "" Then AT_Add_Command(AT_Read_Lock_bits, FCount)
 
             'Baudrate verringern, wichtig !!
-            If AT_Speed > 57 Then
-                ' Writes and reads run at 57 at most. The call after this block restores AT_Speed,
-                ' even when nothing was sent.
-                FT_SetBaudRate(57)
+            If AT_Speed > AT_4500microSecSpeed Then
+                ' Writes and reads run at AT_4500microSecSpeed at most. The call after this block
+                ' restores AT_Speed, even when nothing was sent.
+                FT_SetBaudRate(AT_4500microSecSpeed)
             End If
 
             ' ##### ICSP-Befehl an Interface senden //// Senden und Ergebnis lesen #####
             AT_CommandEx(FCount)
             ' ############################################################################
 
-            If AVR.Flag(8) <> "" Then AT_Get_Next_AsFLowByte(FuseCount2Read)
+            If AVR.Flag(AT_FLowBit0) <> "" Then AT_Get_Next_AsFLowByte(FuseCount2Read)
 
-            If AVR.Flag(16) <> "" Then AT_Get_Next_AsFHighByte(FuseCount2Read)
+            If AVR.Flag(AT_FHighBit0) <> "" Then AT_Get_Next_AsFHighByte(FuseCount2Read)
 
-            If AVR.Flag(24) <> "" Then AT_Get_Next_AsFExtByte(FuseCount2Read)
+            If AVR.Flag(AT_FExtBit0) <> "" Then AT_Get_Next_AsFExtByte(FuseCount2Read)
 
-            If AVR.Flag(0) <> "" Then AT_Get_Next_AsLockByte(FuseCount2Read)
+            If AVR.Flag(AT_LBit0) <> "" Then AT_Get_Next_AsLockByte(FuseCount2Read)
 
         End If
         ' # -------------------------------------------------------------------------------------------
@@ -322,7 +322,7 @@ Public Class FuseMap
         ' # ---------------- New Byte into Lock-Bits -----------------------------------------------------
         If AT_LBit_Flash <> AT_LBit_Last Then
             'Send Fuse-Command 
-            AT_Add_Command(&HACE00000 + AT_LBit_Flash, FCount)
+            AT_Add_Command(AT_Write_Lock_bits + AT_LBit_Flash, FCount)
             ' Wait
             AT_SCKPause(64, FCount)
         End If
@@ -331,7 +331,7 @@ Public Class FuseMap
         ' # ---------------- New Byte into Fuse-Bits (Low-Byte)  ----------------------------------------
         If AT_FLowBit_Flash <> AT_FLowBit_Last Then
             'Send Fuse-Command 
-            AT_Add_Command(&HACA00000 + AT_FLowBit_Flash, FCount)
+            AT_Add_Command(AT_Write_Fuse_bits + AT_FLowBit_Flash, FCount)
             ' Wait
             AT_SCKPause(64, FCount)
         End If
@@ -340,7 +340,7 @@ Public Class FuseMap
         ' # ---------------- New Byte into Fuse-Bits (High-Byte) ----------------------------------------
         If AT_FHighBit_Flash <> AT_FHighBit_Last Then
             'Send Fuse-Command
-            AT_Add_Command(&HACA80000 + AT_FHighBit_Flash, FCount)
+            AT_Add_Command(AT_Write_Fuse_High_bits + AT_FHighBit_Flash, FCount)
             ' Wait
             AT_SCKPause(64, FCount)
         End If
@@ -349,7 +349,7 @@ Public Class FuseMap
         ' # ---------------- New Byte into Fuse-Bits (Ext-Byte) -----------------------------------------
         If AT_FExtBit_Flash <> AT_FExtBit_Last Then
             'Send Fuse-Command
-            AT_Add_Command(&HACA40000 + AT_FExtBit_Flash, FCount)
+            AT_Add_Command(AT_Write_Extended_Fuse_Bits + AT_FExtBit_Flash, FCount)
             ' Wait
             AT_SCKPause(64, FCount)
         End If
@@ -363,29 +363,29 @@ Public Class FuseMap
             ' The four reads are queued in the order low, high, extended, lock, each only when its
             ' AVR.Flag entry is not empty. The AT_Get_Next calls below must use the same order and
             ' the same conditions, or a reply is taken as the wrong byte.
-            If AVR.Flag(8) <> "" Then AT_Add_Command(&H50000000, FCount)
-            If AVR.Flag(16) <> "" Then AT_Add_Command(&H58080000, FCount)
-            If AVR.Flag(24) <> "" Then AT_Add_Command(&H50080000, FCount)
-            If AVR.Flag(0) <> "" Then AT_Add_Command(&H58000000, FCount)
+            If AVR.Flag(AT_FLowBit0) <> "" Then AT_Add_Command(AT_Read_Fuse_bits, FCount)
+            If AVR.Flag(AT_FHighBit0) <> "" Then AT_Add_Command(AT_Read_Fuse_High_bits, FCount)
+            If AVR.Flag(AT_FExtBit0) <> "" Then AT_Add_Command(AT_Read_Extended_Fuse_Bits, FCount)
+            If AVR.Flag(AT_LBit0) <> "" Then AT_Add_Command(AT_Read_Lock_bits, FCount)
 
             'Baudrate verringern, wichtig !!
-            If AT_Speed > 57 Then
+            If AT_Speed > AT_4500microSecSpeed Then
                 ' Unlike SetNewFuse, the speed is not restored after this batch; the next step
                 ' switches to AT_SecSpeed.
-                FT_SetBaudRate(57)
+                FT_SetBaudRate(AT_4500microSecSpeed)
             End If
 
             ' ##### ICSP-Befehl an Interface senden //// Senden und Ergebnis lesen #####
             AT_CommandEx(FCount)
             ' ############################################################################
 
-            If AVR.Flag(8) <> "" Then AT_Get_Next_AsFLowByte(FuseCount2Read)
+            If AVR.Flag(AT_FLowBit0) <> "" Then AT_Get_Next_AsFLowByte(FuseCount2Read)
 
-            If AVR.Flag(16) <> "" Then AT_Get_Next_AsFHighByte(FuseCount2Read)
+            If AVR.Flag(AT_FHighBit0) <> "" Then AT_Get_Next_AsFHighByte(FuseCount2Read)
 
-            If AVR.Flag(24) <> "" Then AT_Get_Next_AsFExtByte(FuseCount2Read)
+            If AVR.Flag(AT_FExtBit0) <> "" Then AT_Get_Next_AsFExtByte(FuseCount2Read)
 
-            If AVR.Flag(0) <> "" Then AT_Get_Next_AsLockByte(FuseCount2Read)
+            If AVR.Flag(AT_LBit0) <> "" Then AT_Get_Next_AsLockByte(FuseCount2Read)
 
         End If
         ' # -------------------------------------------------------------------------------------------
@@ -417,7 +417,7 @@ Public Class FuseMap
         ' Programming-enable instruction. The chip echoes the second byte, 53, as the third byte
         ' of its reply. The check below takes that byte from the hex text: "12345300" gives Right
         ' 4 = "5300" and Left 2 = "53".
-        AT_Add_Command(&HAC530000, FCount)
+        AT_Add_Command(AT_Programming_Enable, FCount)
         ' ##### ICSP-Befehl an Interface senden //// Senden und Ergebnis lesen #####
         AT_CommandEx(FCount)
         ' ############################################################################
@@ -438,23 +438,23 @@ Public Class FuseMap
             FuseCount2Read = FCount
 
             ' Same read order and conditions as above; the replies start at queue position 0.
-            If AVR.Flag(8) <> "" Then AT_Add_Command(&H50000000, FCount)
-            If AVR.Flag(16) <> "" Then AT_Add_Command(&H58080000, FCount)
-            If AVR.Flag(24) <> "" Then AT_Add_Command(&H50080000, FCount)
-            If AVR.Flag(0) <> "" Then AT_Add_Command(&H58000000, FCount)
+            If AVR.Flag(AT_FLowBit0) <> "" Then AT_Add_Command(AT_Read_Fuse_bits, FCount)
+            If AVR.Flag(AT_FHighBit0) <> "" Then AT_Add_Command(AT_Read_Fuse_High_bits, FCount)
+            If AVR.Flag(AT_FExtBit0) <> "" Then AT_Add_Command(AT_Read_Extended_Fuse_Bits, FCount)
+            If AVR.Flag(AT_LBit0) <> "" Then AT_Add_Command(AT_Read_Lock_bits, FCount)
 
 
             ' ##### ICSP-Befehl an Interface senden //// Senden und Ergebnis lesen #####
             AT_CommandEx(FCount)
             ' ############################################################################
 
-            If AVR.Flag(8) <> "" Then AT_Get_Next_AsFLowByte(FuseCount2Read)
+            If AVR.Flag(AT_FLowBit0) <> "" Then AT_Get_Next_AsFLowByte(FuseCount2Read)
 
-            If AVR.Flag(16) <> "" Then AT_Get_Next_AsFHighByte(FuseCount2Read)
+            If AVR.Flag(AT_FHighBit0) <> "" Then AT_Get_Next_AsFHighByte(FuseCount2Read)
 
-            If AVR.Flag(24) <> "" Then AT_Get_Next_AsFExtByte(FuseCount2Read)
+            If AVR.Flag(AT_FExtBit0) <> "" Then AT_Get_Next_AsFExtByte(FuseCount2Read)
 
-            If AVR.Flag(0) <> "" Then AT_Get_Next_AsLockByte(FuseCount2Read)
+            If AVR.Flag(AT_LBit0) <> "" Then AT_Get_Next_AsLockByte(FuseCount2Read)
 
             ' A mismatch at the chosen speed is taken to mean the chip is too slow for it.
             If AT_LBit_Flash <> AT_LBit_Last Then Retval = 1
@@ -482,7 +482,7 @@ Public Class FuseMap
                 FCount = 0
                 FuseCount2Read = FCount
 
-                AT_Add_Command(&HAC530000, FCount)
+                AT_Add_Command(AT_Programming_Enable, FCount)
                 ' ##### ICSP-Befehl an Interface senden //// Senden und Ergebnis lesen #####
                 AT_CommandEx(FCount)
                 ' ############################################################################
