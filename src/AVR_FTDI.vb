@@ -35,7 +35,7 @@ Public Class AVR_FTDI
         FT232R.ShowDialog()
         FT232R.Height = 364
         If FT_Description = "" Then Exit Sub
-        FT_Device.InTransferSize(&HFFFF)
+        FT_Device.InTransferSize(FT_USBBuffer)
         FT_SetBaudRate(AT_SecSpeed)
         AT_AllOff()
         InfoBox.AppendText("Connect OK !" & vbCrLf)
@@ -50,7 +50,6 @@ Public Class AVR_FTDI
         Dim reg As Microsoft.Win32.RegistryKey
         Dim i As Integer
         Dim Lw As Integer
-        Dim z As Integer
 
         ' OpenSubKey returns Nothing for a missing key, so the chain is created level by level.
         reg = Registry.ClassesRoot.OpenSubKey("Applications\AVR FTDI ISP-Prog.exe\shell\open\command", True)
@@ -108,8 +107,7 @@ Public Class AVR_FTDI
         reg.SetValue("ToolSourceKey" & i.ToString, "")
         reg.SetValue("ToolTitle" & i.ToString, "AVR FTDI ISP-Prog")
         ' Passed as Integer, so the value is stored as a DWORD.
-        z = &H11
-        reg.SetValue("ToolOpt" & i.ToString, z)
+        reg.SetValue("ToolOpt" & i.ToString, &H11)
 
         i += 1
         reg.SetValue("ToolCmd" & i.ToString, Path_Own & "AVR FTDI ISP-Prog.exe")
@@ -117,8 +115,7 @@ Public Class AVR_FTDI
         reg.SetValue("ToolDir" & i.ToString, Path_Own)
         reg.SetValue("ToolSourceKey" & i.ToString, "")
         reg.SetValue("ToolTitle" & i.ToString, "AVR FTDI ISP-Prog force Settings")
-        z = &H11
-        reg.SetValue("ToolOpt" & i.ToString, z)
+        reg.SetValue("ToolOpt" & i.ToString, &H11)
 
         reg.SetValue("ToolNumKeys", i + 1)
         MsgBox("AVR FTDI ISP-Prog wurde in AVRStudio 5.0 registriert")
@@ -140,8 +137,7 @@ AVRStudio51:
         reg.SetValue("ToolDir" & i.ToString, Path_Own)
         reg.SetValue("ToolSourceKey" & i.ToString, "")
         reg.SetValue("ToolTitle" & i.ToString, "AVR FTDI ISP-Prog")
-        z = &H11
-        reg.SetValue("ToolOpt" & i.ToString, z)
+        reg.SetValue("ToolOpt" & i.ToString, &H11)
 
         i += 1
         reg.SetValue("ToolCmd" & i.ToString, Path_Own & "AVR FTDI ISP-Prog.exe")
@@ -149,8 +145,7 @@ AVRStudio51:
         reg.SetValue("ToolDir" & i.ToString, Path_Own)
         reg.SetValue("ToolSourceKey" & i.ToString, "")
         reg.SetValue("ToolTitle" & i.ToString, "AVR FTDI ISP-Prog force Settings")
-        z = &H11
-        reg.SetValue("ToolOpt" & i.ToString, z)
+        reg.SetValue("ToolOpt" & i.ToString, &H11)
 
         reg.SetValue("ToolNumKeys", i + 1)
 
@@ -160,7 +155,6 @@ AVRStudio51:
 
     Private Sub AVR_FTDI_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
         Dim Project As Boolean = False
-        Dim cmt_Fuses As String
         Dim x, y As Integer
         Dim TextBuf, DatBuf, SubPath As String
         Dim DatumMem, DatumMax As DateTime
@@ -202,7 +196,7 @@ AVRStudio51:
             FT232R.ShowDialog()
             FT232R.Height = 364
             If FT_Description = "" Then Exit Sub
-            FT_Device.InTransferSize(&HFFFF)
+            FT_Device.InTransferSize(FT_USBBuffer)
             FT_SetBaudRate(AT_Speed)
             InfoBox.AppendText("Connect OK !" & vbCrLf)
             Fortschritt.Value = 0
@@ -330,16 +324,6 @@ AVRStudio51:
         If My.Computer.FileSystem.FileExists(Path_Projekt & Name_Main & ".fuses") Then
             FT232R.TplBuffer = My.Computer.FileSystem.ReadAllText(Path_Projekt & Name_Main & ".fuses", System.Text.Encoding.Default)
 
-            cmt_Fuses = "AF_LockBits = " & Microsoft.VisualBasic.Right("0" & Hex(AT_LBit_New), 2)
-            cmt_Fuses &= vbCrLf & "AF_FuseBits = " & Microsoft.VisualBasic.Right("0" & Hex(AT_FLowBit_New), 2)
-            cmt_Fuses &= vbCrLf & "AF_HighFuseBits = " & Microsoft.VisualBasic.Right("0" & Hex(AT_FHighBit_New), 2)
-            cmt_Fuses &= vbCrLf & "AF_ExtFuseBits = " & Microsoft.VisualBasic.Right("0" & Hex(AT_FExtBit_New), 2)
-            cmt_Fuses &= vbCrLf & "FF_LockBits = " & Microsoft.VisualBasic.Right("0" & Hex(AT_LBit_Flash), 2)
-            cmt_Fuses &= vbCrLf & "FF_FuseBits = " & Microsoft.VisualBasic.Right("0" & Hex(AT_FLowBit_Flash), 2)
-            cmt_Fuses &= vbCrLf & "FF_HighFuseBits = " & Microsoft.VisualBasic.Right("0" & Hex(AT_FHighBit_Flash), 2)
-            cmt_Fuses &= vbCrLf & "FF_ExtFuseBits = " & Microsoft.VisualBasic.Right("0" & Hex(AT_FExtBit_Flash), 2)
-            cmt_Fuses &= vbCrLf & "Speed = " & AT_Speed.ToString
-            cmt_Fuses &= vbCrLf & "IOMask = " & Microsoft.VisualBasic.Right("0" & Hex(FT_IOMask), 2)
             AT_LBit_New = Val("&H" & FT232R.Tpl_Get_Name("AF_LockBits"))
             AT_FLowBit_New = Val("&H" & FT232R.Tpl_Get_Name("AF_FuseBits"))
             AT_FHighBit_New = Val("&H" & FT232R.Tpl_Get_Name("AF_HighFuseBits"))
@@ -369,7 +353,7 @@ AVRStudio51:
 
             FT232Select.FT232R_Check()
             FT232R.Aktivate_Template(FT232R.TplEntry)
-            FT_Device.InTransferSize(&HFFFF)
+            FT_Device.InTransferSize(FT_USBBuffer)
             FT_SetBaudRate(AT_SecSpeed)
             InfoBox.AppendText("Connect OK !" + vbCrLf)
             Refresh()
@@ -403,7 +387,7 @@ AVRStudio51:
             FT232R.ShowDialog()
             FT232R.Height = 364
             If FT_Description = "" Then Exit Sub
-            FT_Device.InTransferSize(&HFFFF)
+            FT_Device.InTransferSize(FT_USBBuffer)
             FT_SetBaudRate(AT_SecSpeed)
             InfoBox.AppendText("Connect OK !" & vbCrLf)
             Refresh()
@@ -574,7 +558,7 @@ AVRStudio51:
     ''' they are.
     ''' </summary>
     Private Sub AVR_open_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AVR_open.Click
-        FT_Device.InTransferSize(&HFFFF)
+        FT_Device.InTransferSize(FT_USBBuffer)
         FT_SetBaudRate(AT_SecSpeed)
         If AT_OpenDevice() = False Then Exit Sub
 
