@@ -464,8 +464,7 @@ Module ATMEL_ISP
         Dim Temp As Integer
         Dim FTPause As Integer
         Dim AVRHast As Integer
-        Dim In_Last_stead_Out_Bytes As UShort
-        Dim Out_Last_stead_In_Bytes As UShort
+        Dim OutBufferPointer As UShort
         Dim I, Z As Integer
         Dim RZ As Integer
         Dim RZ2 As String
@@ -542,8 +541,7 @@ Module ATMEL_ISP
             AVR_FTDI.InfoBox.Refresh()
             AVR_FTDI.InfoBox.ScrollToCaret()
 
-            Out_Last_stead_In_Bytes = 0
-            In_Last_stead_Out_Bytes = 0
+            OutBufferPointer = 0
             AVRHast = 0
             AVRReadBufferH = 0
             AVRCheckH = 0
@@ -552,7 +550,7 @@ Module ATMEL_ISP
 
                 ' Queued only in the first batch of each block; later batches of the same block do
                 ' not repeat it.
-                If Block16Max > 0 Then AT_Add_Command(AT_Load_Ext_Adr_Byte + Block16 * 256, Out_Last_stead_In_Bytes)
+                If Block16Max > 0 Then AT_Add_Command(AT_Load_Ext_Adr_Byte + Block16 * 256, OutBufferPointer)
 
                 If AVR.FLASHblock = 0 Then
                     ' The word offset goes into bits 8..23 and one data byte into bits 0..7. For
@@ -561,12 +559,12 @@ Module ATMEL_ISP
                     ' AT_Write_Program_Memory_Low/High hold the same values as the page-load
                     ' constants.
                     AT_Add_Command(AT_Write_Program_Memory_Low + SteckAdr(AVRHast) * 256 _
-                                   + (Daten(Block16Adr + SteckAdr(AVRHast)) Mod 256), Out_Last_stead_In_Bytes)
+                                   + (Daten(Block16Adr + SteckAdr(AVRHast)) Mod 256), OutBufferPointer)
                     AT_Add_Command(AT_Write_Program_Memory_High + SteckAdr(AVRHast) * 256 _
-                                   + (Daten(Block16Adr + SteckAdr(AVRHast)) >> 8), Out_Last_stead_In_Bytes)
+                                   + (Daten(Block16Adr + SteckAdr(AVRHast)) >> 8), OutBufferPointer)
                     ' Each write is followed by 64 samples with SCK low before the next
                     ' instruction.
-                    AT_SCKPause(64, Out_Last_stead_In_Bytes)
+                    AT_SCKPause(64, OutBufferPointer)
                     AVRHast = AVRHast + 1
 
                     ' Reads trail writes: each pass of the inner loop writes word AVRHast and
@@ -580,38 +578,38 @@ Module ATMEL_ISP
                         ' One pass queues 320 bytes: write low, write high, a 64-sample pause,
                         ' read low and read high. The 360 margin keeps the batch below 63347 bytes
                         ' plus the closing byte of AT_CommandEx.
-                        Do While Out_Last_stead_In_Bytes + 360 <= 63347 And AVRHast <= AVRH
+                        Do While OutBufferPointer + 360 <= 63347 And AVRHast <= AVRH
                             AT_Add_Command(AT_Write_Program_Memory_Low + SteckAdr(AVRHast) * 256 _
-                                           + (Daten(Block16Adr + SteckAdr(AVRHast)) Mod 256), Out_Last_stead_In_Bytes)
+                                           + (Daten(Block16Adr + SteckAdr(AVRHast)) Mod 256), OutBufferPointer)
                             AT_Add_Command(AT_Write_Program_Memory_High + SteckAdr(AVRHast) * 256 _
-                                           + (Daten(Block16Adr + SteckAdr(AVRHast)) >> 8), Out_Last_stead_In_Bytes)
-                            AT_SCKPause(64, Out_Last_stead_In_Bytes)
+                                           + (Daten(Block16Adr + SteckAdr(AVRHast)) >> 8), OutBufferPointer)
+                            AT_SCKPause(64, OutBufferPointer)
                             ' AVRReadBuffer records the output offset of the read's first
                             ' instruction. Verification looks at that offset +1 for the low byte
                             ' and +65 for the high byte.
-                            AVRReadBuffer(AVRReadBufferH) = Out_Last_stead_In_Bytes
-                            AT_Add_Command(AT_Read_Program_Memory_Low + SteckAdr(AVRReadBufferH) * 256, Out_Last_stead_In_Bytes)
-                            AT_Add_Command(AT_Read_Program_Memory_High + SteckAdr(AVRReadBufferH) * 256, Out_Last_stead_In_Bytes)
+                            AVRReadBuffer(AVRReadBufferH) = OutBufferPointer
+                            AT_Add_Command(AT_Read_Program_Memory_Low + SteckAdr(AVRReadBufferH) * 256, OutBufferPointer)
+                            AT_Add_Command(AT_Read_Program_Memory_High + SteckAdr(AVRReadBufferH) * 256, OutBufferPointer)
                             AVRHast = AVRHast + 1
                             AVRReadBufferH = AVRReadBufferH + 1
                         Loop
 
                         ' 196 covers one write pair plus its pause, 192 bytes.
-                        If Out_Last_stead_In_Bytes + 196 < 63347 And AVRHast <= AVRH Then
+                        If OutBufferPointer + 196 < 63347 And AVRHast <= AVRH Then
                             AT_Add_Command(AT_Write_Program_Memory_Low + SteckAdr(AVRHast) * 256 _
-                                           + (Daten(Block16Adr + SteckAdr(AVRHast)) Mod 256), Out_Last_stead_In_Bytes)
+                                           + (Daten(Block16Adr + SteckAdr(AVRHast)) Mod 256), OutBufferPointer)
                             AT_Add_Command(AT_Write_Program_Memory_High + SteckAdr(AVRHast) * 256 _
-                                           + (Daten(Block16Adr + SteckAdr(AVRHast)) >> 8), Out_Last_stead_In_Bytes)
-                            AT_SCKPause(64, Out_Last_stead_In_Bytes)
+                                           + (Daten(Block16Adr + SteckAdr(AVRHast)) >> 8), OutBufferPointer)
+                            AT_SCKPause(64, OutBufferPointer)
                             AVRHast = AVRHast + 1
                         End If
 
                         ' Drains pending reads only while room remains; the rest carry over into
                         ' the next batch.
-                        Do While Not (Out_Last_stead_In_Bytes + 196 > 63347 Or AVRReadBufferH = AVRHast)
-                            AVRReadBuffer(AVRReadBufferH) = Out_Last_stead_In_Bytes
-                            AT_Add_Command(AT_Read_Program_Memory_Low + SteckAdr(AVRReadBufferH) * 256, Out_Last_stead_In_Bytes)
-                            AT_Add_Command(AT_Read_Program_Memory_High + SteckAdr(AVRReadBufferH) * 256, Out_Last_stead_In_Bytes)
+                        Do While Not (OutBufferPointer + 196 > 63347 Or AVRReadBufferH = AVRHast)
+                            AVRReadBuffer(AVRReadBufferH) = OutBufferPointer
+                            AT_Add_Command(AT_Read_Program_Memory_Low + SteckAdr(AVRReadBufferH) * 256, OutBufferPointer)
+                            AT_Add_Command(AT_Read_Program_Memory_High + SteckAdr(AVRReadBufferH) * 256, OutBufferPointer)
                             AVRReadBufferH = AVRReadBufferH + 1
                         Loop
 
@@ -619,7 +617,7 @@ Module ATMEL_ISP
                         ' scaling of FT_SetBaudRate. The pauses are counted in samples, so this
                         ' rate sets how long they last.
                         FT_Device.SetBaudRate(CUInt(FTPause))
-                        AT_CommandEx(Out_Last_stead_In_Bytes)
+                        AT_CommandEx(OutBufferPointer)
 
                         'Auswertung
                         DumpFlash(SteckAdr(AVRCheckH), SteckAdr(AVRReadBufferH) - SteckAdr(AVRCheckH) - 1, Daten)
@@ -636,8 +634,7 @@ Module ATMEL_ISP
                         ' The pointers restart at 0 because the next batch is a new transfer and
                         ' AT_CommandEx rebuilds FT_InBuffer.
                         AVRCheckH = AVRReadBufferH
-                        Out_Last_stead_In_Bytes = 0
-                        In_Last_stead_Out_Bytes = 0
+                        OutBufferPointer = 0
                         AVR_FTDI.Fortschritt.Value = AVRReadBufferH
                     Loop
 
@@ -658,11 +655,11 @@ Module ATMEL_ISP
                         If AVRHast - AVRReadBufferH >= RZ Then
                             For Z = 1 To RZ - 1
                                 RZ2 = RZ2 & "Info: Speed Read Block - Read" & vbNewLine
-                                AVRReadBuffer(AVRReadBufferH) = Out_Last_stead_In_Bytes
+                                AVRReadBuffer(AVRReadBufferH) = OutBufferPointer
                                 For I = 0 To AVR.FLASHblock - 1
                                     'Jetzt folgt das Read
-                                    AT_Add_Command(AT_Read_Program_Memory_Low + (SteckAdr(AVRReadBufferH) + I) * 256, Out_Last_stead_In_Bytes)
-                                    AT_Add_Command(AT_Read_Program_Memory_High + (SteckAdr(AVRReadBufferH) + I) * 256, Out_Last_stead_In_Bytes)
+                                    AT_Add_Command(AT_Read_Program_Memory_Low + (SteckAdr(AVRReadBufferH) + I) * 256, OutBufferPointer)
+                                    AT_Add_Command(AT_Read_Program_Memory_High + (SteckAdr(AVRReadBufferH) + I) * 256, OutBufferPointer)
                                 Next
                                 AVRReadBufferH = AVRReadBufferH + 1
                             Next
@@ -678,74 +675,74 @@ Module ATMEL_ISP
                                     ' after the loop. SteckAdr entries are multiples of
                                     ' FLASHblock, so the two fit together.
                                     AT_Add_Command(AT_Write_Program_Memory_Low + I * 256 _
-                                                   + (Daten(Block16Adr + SteckAdr(AVRHast) + I) Mod 256), Out_Last_stead_In_Bytes)
+                                                   + (Daten(Block16Adr + SteckAdr(AVRHast) + I) Mod 256), OutBufferPointer)
                                     AT_Add_Command(AT_Write_Program_Memory_High + I * 256 _
-                                                   + (Daten(Block16Adr + SteckAdr(AVRHast) + I) >> 8), Out_Last_stead_In_Bytes)
+                                                   + (Daten(Block16Adr + SteckAdr(AVRHast) + I) >> 8), OutBufferPointer)
                                 Next
-                                AT_Add_Command(AT_Write_Program_MemoryPage + SteckAdr(AVRHast) * 256, Out_Last_stead_In_Bytes)
+                                AT_Add_Command(AT_Write_Program_MemoryPage + SteckAdr(AVRHast) * 256, OutBufferPointer)
                                 AVRHast = AVRHast + 1
 
                                 RZ2 = RZ2 & "Info: 4,5 ms Pause" & vbNewLine
                                 ' The pause is 96 samples per page word; for example, 32-word
                                 ' pages give 3072 samples with SCK low.
-                                AT_SCKPause(CUShort(96 * AVR.FLASHblock), Out_Last_stead_In_Bytes)
+                                AT_SCKPause(CUShort(96 * AVR.FLASHblock), OutBufferPointer)
                             End If
                         End If
 
                         ' One pass costs FLASHblock × 352 + 64 bytes: 128 per word to read, 128
                         ' per word to load, 96 per word of pause, and 64 for the page write. The
                         ' limit 63283 is 63347 − 64, which leaves room for that page write.
-                        Do While Not (Out_Last_stead_In_Bytes + AVR.FLASHblock * 352 > 63283 Or AVRHast > AVRH)
+                        Do While Not (OutBufferPointer + AVR.FLASHblock * 352 > 63283 Or AVRHast > AVRH)
                             ' Each pass reads back a page written in an earlier pass before it
                             ' loads and writes the next one. A page is never read in the same pass
                             ' that writes it.
-                            AVRReadBuffer(AVRReadBufferH) = Out_Last_stead_In_Bytes
+                            AVRReadBuffer(AVRReadBufferH) = OutBufferPointer
                             RZ2 = RZ2 & "Info: Block - Read" & vbNewLine
                             For I = 0 To AVR.FLASHblock - 1
-                                AT_Add_Command(AT_Read_Program_Memory_Low + (SteckAdr(AVRReadBufferH) + I) * 256, Out_Last_stead_In_Bytes)
-                                AT_Add_Command(AT_Read_Program_Memory_High + (SteckAdr(AVRReadBufferH) + I) * 256, Out_Last_stead_In_Bytes)
+                                AT_Add_Command(AT_Read_Program_Memory_Low + (SteckAdr(AVRReadBufferH) + I) * 256, OutBufferPointer)
+                                AT_Add_Command(AT_Read_Program_Memory_High + (SteckAdr(AVRReadBufferH) + I) * 256, OutBufferPointer)
                             Next
                             RZ2 = RZ2 & "Info: Block - Write" & vbNewLine
                             For I = 0 To AVR.FLASHblock - 1
                                 AT_Add_Command(AT_Write_Program_Memory_Low + I * 256 + _
-                                               (Daten(Block16Adr + SteckAdr(AVRHast) + I) Mod 256), Out_Last_stead_In_Bytes)
+                                               (Daten(Block16Adr + SteckAdr(AVRHast) + I) Mod 256), OutBufferPointer)
                                 AT_Add_Command(AT_Write_Program_Memory_High + I * 256 + _
-                                               (Daten(Block16Adr + SteckAdr(AVRHast) + I) >> 8), Out_Last_stead_In_Bytes)
+                                               (Daten(Block16Adr + SteckAdr(AVRHast) + I) >> 8), OutBufferPointer)
                             Next
-                            AT_Add_Command(AT_Write_Program_MemoryPage + SteckAdr(AVRHast) * 256, Out_Last_stead_In_Bytes)
+                            AT_Add_Command(AT_Write_Program_MemoryPage + SteckAdr(AVRHast) * 256, OutBufferPointer)
                             AVRHast = AVRHast + 1
                             AVRReadBufferH = AVRReadBufferH + 1
 
-                            If Out_Last_stead_In_Bytes + AVR.FLASHblock * 352 <= 63283 Then
+                            If OutBufferPointer + AVR.FLASHblock * 352 <= 63283 Then
                                 RZ2 = RZ2 & "Info: 4,5 ms Pause" & vbNewLine
-                                AT_SCKPause(CUShort(96 * AVR.FLASHblock), Out_Last_stead_In_Bytes)
+                                AT_SCKPause(CUShort(96 * AVR.FLASHblock), OutBufferPointer)
                             End If
 
                         Loop
 
                         ' After the last write, one more pause is added if room remains. 224 per
                         ' word covers this 96-sample pause and the 128-byte read of the last page.
-                        If Out_Last_stead_In_Bytes + AVR.FLASHblock * 224 <= 63347 And AVRReadBufferH < AVRHast And AVRHast > AVRH Then
+                        If OutBufferPointer + AVR.FLASHblock * 224 <= 63347 And AVRReadBufferH < AVRHast And AVRHast > AVRH Then
                             RZ2 = RZ2 & "Info: 4,5 ms Pause" & vbNewLine
-                            AT_SCKPause(CUShort(96 * AVR.FLASHblock), Out_Last_stead_In_Bytes)
+                            AT_SCKPause(CUShort(96 * AVR.FLASHblock), OutBufferPointer)
                         End If
 
 
                         'Lesen vom letzten geschrieben bis zum anfang
-                        Do While Not (Out_Last_stead_In_Bytes + AVR.FLASHblock * 128 > 63347 Or AVRReadBufferH = _
+                        Do While Not (OutBufferPointer + AVR.FLASHblock * 128 > 63347 Or AVRReadBufferH = _
                                       AVRHast Or AVRHast <= AVRH)
                             ' These trailing reads run only after every page is written (AVRHast >
                             ' AVRH). Before that, reads stay paired with writes in the loop above.
                             RZ2 = RZ2 & "Info: Block - Read after all Write" & vbNewLine
-                            AVRReadBuffer(AVRReadBufferH) = Out_Last_stead_In_Bytes
+                            AVRReadBuffer(AVRReadBufferH) = OutBufferPointer
                             For I = 0 To AVR.FLASHblock - 1
-                                AT_Add_Command(AT_Read_Program_Memory_Low + (SteckAdr(AVRReadBufferH) + I) * 256, Out_Last_stead_In_Bytes)
-                                AT_Add_Command(AT_Read_Program_Memory_High + (SteckAdr(AVRReadBufferH) + I) * 256, Out_Last_stead_In_Bytes)
+                                AT_Add_Command(AT_Read_Program_Memory_Low + (SteckAdr(AVRReadBufferH) + I) * 256, OutBufferPointer)
+                                AT_Add_Command(AT_Read_Program_Memory_High + (SteckAdr(AVRReadBufferH) + I) * 256, OutBufferPointer)
                             Next
                             AVRReadBufferH = AVRReadBufferH + 1
                         Loop
 
-                        AT_CommandEx(Out_Last_stead_In_Bytes)
+                        AT_CommandEx(OutBufferPointer)
 
                         'Auswerten ob die Daten richtig geschrieben wurden
                         For I = AVRCheckH To AVRReadBufferH - 1
@@ -771,8 +768,7 @@ Module ATMEL_ISP
                         Next
 
                         AVRCheckH = AVRReadBufferH
-                        Out_Last_stead_In_Bytes = 0
-                        In_Last_stead_Out_Bytes = 0
+                        OutBufferPointer = 0
                         AVR_FTDI.Fortschritt.Value = AVRReadBufferH
                         '-----------------------------
                     Loop
@@ -852,7 +848,7 @@ Module ATMEL_ISP
 
         'Variablen
         Dim SteckAdr(0 To 4096) As Integer
-        Dim EEpromAdr As Integer
+        Dim RZ As Integer
         Dim AVR_Pos_Write As Integer
         Dim AVR_Pos As Integer
         Dim AVRReadBuffer(0 To 4095) As Integer
@@ -862,8 +858,7 @@ Module ATMEL_ISP
         Dim Temp As Integer
         Dim FTPause As Integer
         Dim AVRHast As Integer
-        Dim In_Last_stead_Out_Bytes As UShort
-        Dim Out_Last_stead_In_Bytes As UShort
+        Dim OutBufferPointer As UShort
         Dim I, Z As Integer
 
 
@@ -885,7 +880,7 @@ Module ATMEL_ISP
             ' EEPROMblock; for example, 4-byte pages compare against 1020.
             FTPause = AT_4500microSecSpeed * AVR.EEPROMblock
             'Flash neuer Block
-            EEpromAdr = 255 * AVR.EEPROMblock
+            RZ = 255 * AVR.EEPROMblock
 
             'Temp und RZ veröffentlicht für Checksumme
             For AVR_Pos_Write = 0 To AVR.EEPROM - 1 Step AVR.EEPROMblock
@@ -894,7 +889,7 @@ Module ATMEL_ISP
                     Temp = Temp + Daten(AVR_Pos_Write + AVR_Pos)
                 Next
                 'Speicherbereich enthält unterschiedliches:
-                If Temp <> EEpromAdr Then
+                If Temp <> RZ Then
                     SteckAdr(AVRH) = AVR_Pos_Write
                     AVRH = AVRH + 1
                 End If
@@ -916,8 +911,7 @@ Module ATMEL_ISP
         AVR_FTDI.InfoBox.Refresh()
         AVR_FTDI.InfoBox.ScrollToCaret()
 
-        Out_Last_stead_In_Bytes = 0
-        In_Last_stead_Out_Bytes = 0
+        OutBufferPointer = 0
         AVRHast = 0
         AVRReadBufferH = 0
         AVRCheckH = 0
@@ -927,39 +921,39 @@ Module ATMEL_ISP
 
                 ' The data byte goes straight into bits 0..7, so Daten elements must be 0 to 255.
                 AT_Add_Command(AT_Write_EEPROM + SteckAdr(AVRHast) * 256 + _
-                                Daten(SteckAdr(AVRHast)), Out_Last_stead_In_Bytes)
-                AT_SCKPause(64, Out_Last_stead_In_Bytes)
+                                Daten(SteckAdr(AVRHast)), OutBufferPointer)
+                AT_SCKPause(64, OutBufferPointer)
 
                 AVRHast = AVRHast + 1
                 Do Until AVRHast = AVRReadBufferH
                     ' One pass queues a write, a 64-sample pause and a read, 192 bytes checked
                     ' with a 196 margin. Each read trails its write by one step, as in the flash
                     ' pipeline.
-                    Do While Out_Last_stead_In_Bytes + 196 <= 63347 And AVRHast <= AVRH
+                    Do While OutBufferPointer + 196 <= 63347 And AVRHast <= AVRH
                         AT_Add_Command(AT_Write_EEPROM + SteckAdr(AVRHast) * 256 + _
-                                        Daten(SteckAdr(AVRHast)), Out_Last_stead_In_Bytes)
-                        AT_SCKPause(64, Out_Last_stead_In_Bytes)
-                        AVRReadBuffer(AVRReadBufferH) = Out_Last_stead_In_Bytes
-                        AT_Add_Command(AT_Read_EEPROM + SteckAdr(AVRReadBufferH) * 256, Out_Last_stead_In_Bytes)
+                                        Daten(SteckAdr(AVRHast)), OutBufferPointer)
+                        AT_SCKPause(64, OutBufferPointer)
+                        AVRReadBuffer(AVRReadBufferH) = OutBufferPointer
+                        AT_Add_Command(AT_Read_EEPROM + SteckAdr(AVRReadBufferH) * 256, OutBufferPointer)
                         AVRHast = AVRHast + 1
                         AVRReadBufferH = AVRReadBufferH + 1
                     Loop
 
-                    If Out_Last_stead_In_Bytes + 128 < 63347 And AVRHast <= AVRH Then
+                    If OutBufferPointer + 128 < 63347 And AVRHast <= AVRH Then
                         AT_Add_Command(AT_Write_EEPROM + SteckAdr(AVRHast) * 256 + _
-                                        Daten(SteckAdr(AVRHast)), Out_Last_stead_In_Bytes)
-                        AT_SCKPause(64, Out_Last_stead_In_Bytes)
+                                        Daten(SteckAdr(AVRHast)), OutBufferPointer)
+                        AT_SCKPause(64, OutBufferPointer)
                         AVRHast = AVRHast + 1
                     End If
 
-                    Do While Not (Out_Last_stead_In_Bytes + 128 > 63347 Or AVRReadBufferH = AVRHast)
-                        AVRReadBuffer(AVRReadBufferH) = Out_Last_stead_In_Bytes
-                        AT_Add_Command(AT_Read_EEPROM + SteckAdr(AVRReadBufferH) * 256, Out_Last_stead_In_Bytes)
+                    Do While Not (OutBufferPointer + 128 > 63347 Or AVRReadBufferH = AVRHast)
+                        AVRReadBuffer(AVRReadBufferH) = OutBufferPointer
+                        AT_Add_Command(AT_Read_EEPROM + SteckAdr(AVRReadBufferH) * 256, OutBufferPointer)
                         AVRReadBufferH = AVRReadBufferH + 1
                     Loop
 
                     FT_Device.SetBaudRate(CUInt(FTPause))
-                    AT_CommandEx(Out_Last_stead_In_Bytes)
+                    AT_CommandEx(OutBufferPointer)
 
                     'Auswertung
                     For I = AVRCheckH To AVRReadBufferH - 1
@@ -972,8 +966,7 @@ Module ATMEL_ISP
                     Next
 
                     AVRCheckH = AVRReadBufferH
-                    Out_Last_stead_In_Bytes = 0
-                    In_Last_stead_Out_Bytes = 0
+                    OutBufferPointer = 0
                     AVR_FTDI.Fortschritt.Value = AVRReadBufferH
                     '-----------------------------
                 Loop
@@ -987,55 +980,55 @@ Module ATMEL_ISP
                     ' Page loads take the byte index within the page in bits 8..15; the page
                     ' address goes with the page write instruction.
                     AT_Add_Command(AT_Load_EEPROM_MemoryPage + I * 256 + _
-                                   Daten(SteckAdr(AVRHast) + I), Out_Last_stead_In_Bytes)
+                                   Daten(SteckAdr(AVRHast) + I), OutBufferPointer)
                 Next
-                AT_Add_Command(AT_Write_EEPROM_MemoryPage + SteckAdr(AVRHast) * 256, Out_Last_stead_In_Bytes)
-                AT_SCKPause(CUShort(64 * AVR.EEPROMblock), Out_Last_stead_In_Bytes)
+                AT_Add_Command(AT_Write_EEPROM_MemoryPage + SteckAdr(AVRHast) * 256, OutBufferPointer)
+                AT_SCKPause(CUShort(64 * AVR.EEPROMblock), OutBufferPointer)
 
                 AVRHast = AVRHast + 1
 
                 Do Until AVRHast = AVRReadBufferH
                     ' One pass costs EEPROMblock × 192 + 64 bytes: 64 per byte each for load,
                     ' pause and read, plus the page write. 63283 leaves room for that page write.
-                    Do While Out_Last_stead_In_Bytes + AVR.EEPROMblock * 192 <= 63283 And _
+                    Do While OutBufferPointer + AVR.EEPROMblock * 192 <= 63283 And _
                             AVRHast <= AVRH
                         For I = 0 To AVR.EEPROMblock - 1
                             AT_Add_Command(AT_Load_EEPROM_MemoryPage + I * 256 + _
-                                           Daten(SteckAdr(AVRHast) + I), Out_Last_stead_In_Bytes)
+                                           Daten(SteckAdr(AVRHast) + I), OutBufferPointer)
                         Next
-                        AT_Add_Command(AT_Write_EEPROM_MemoryPage + SteckAdr(AVRHast) * 256, Out_Last_stead_In_Bytes)
-                        AT_SCKPause(CUShort(64 * AVR.EEPROMblock), Out_Last_stead_In_Bytes)
+                        AT_Add_Command(AT_Write_EEPROM_MemoryPage + SteckAdr(AVRHast) * 256, OutBufferPointer)
+                        AT_SCKPause(CUShort(64 * AVR.EEPROMblock), OutBufferPointer)
 
-                        AVRReadBuffer(AVRReadBufferH) = Out_Last_stead_In_Bytes
+                        AVRReadBuffer(AVRReadBufferH) = OutBufferPointer
                         For I = 0 To AVR.EEPROMblock - 1
-                            AT_Add_Command(AT_Read_EEPROM + (SteckAdr(AVRReadBufferH) + I) * 256, Out_Last_stead_In_Bytes)
+                            AT_Add_Command(AT_Read_EEPROM + (SteckAdr(AVRReadBufferH) + I) * 256, OutBufferPointer)
                         Next
 
                         AVRHast = AVRHast + 1
                         AVRReadBufferH = AVRReadBufferH + 1
                     Loop
 
-                    If Out_Last_stead_In_Bytes + AVR.EEPROMblock * 128 < 63283 And AVRHast <= AVRH Then
+                    If OutBufferPointer + AVR.EEPROMblock * 128 < 63283 And AVRHast <= AVRH Then
                         For I = 0 To AVR.EEPROMblock - 1
                             AT_Add_Command(AT_Load_EEPROM_MemoryPage + I * 256 + _
-                                           Daten(SteckAdr(AVRHast) + I), Out_Last_stead_In_Bytes)
+                                           Daten(SteckAdr(AVRHast) + I), OutBufferPointer)
 
                         Next
-                        AT_Add_Command(AT_Write_EEPROM_MemoryPage + SteckAdr(AVRHast) * 256, Out_Last_stead_In_Bytes)
-                        AT_SCKPause(CUShort(64 * AVR.EEPROMblock), Out_Last_stead_In_Bytes)
+                        AT_Add_Command(AT_Write_EEPROM_MemoryPage + SteckAdr(AVRHast) * 256, OutBufferPointer)
+                        AT_SCKPause(CUShort(64 * AVR.EEPROMblock), OutBufferPointer)
                         AVRHast = AVRHast + 1
                     End If
 
-                    Do While Not (Out_Last_stead_In_Bytes + AVR.EEPROMblock * 128 > 63283 Or AVRReadBufferH = AVRHast)
-                        AVRReadBuffer(AVRReadBufferH) = Out_Last_stead_In_Bytes
+                    Do While Not (OutBufferPointer + AVR.EEPROMblock * 128 > 63283 Or AVRReadBufferH = AVRHast)
+                        AVRReadBuffer(AVRReadBufferH) = OutBufferPointer
                         For I = 0 To AVR.EEPROMblock - 1
-                            AT_Add_Command(AT_Read_EEPROM + (SteckAdr(AVRReadBufferH) + I) * 256, Out_Last_stead_In_Bytes)
+                            AT_Add_Command(AT_Read_EEPROM + (SteckAdr(AVRReadBufferH) + I) * 256, OutBufferPointer)
                         Next
                         AVRReadBufferH = AVRReadBufferH + 1
                     Loop
 
                     FT_Device.SetBaudRate(CUInt(FTPause))
-                    AT_CommandEx(Out_Last_stead_In_Bytes)
+                    AT_CommandEx(OutBufferPointer)
 
                     'Auswertung
                     For I = AVRCheckH To AVRReadBufferH - 1
@@ -1051,8 +1044,7 @@ Module ATMEL_ISP
                     Next
 
                     AVRCheckH = AVRReadBufferH
-                    Out_Last_stead_In_Bytes = 0
-                    In_Last_stead_Out_Bytes = 0
+                    OutBufferPointer = 0
                     AVR_FTDI.Fortschritt.Value = AVRReadBufferH
                     '-----------------------------
                 Loop
