@@ -154,7 +154,7 @@ Module ATMEL_ISP
     Public FT_OutBuffer(0 To 64000) As Byte
     Public FT_Device As New FTD2XX_NET.FTDI
     Public FT_Description As String = ""
-    Public FT_IOMask As Byte = "0"
+    Public FT_IOMask As Byte = 0
     Public trasmited As Integer
     Public recived As Integer
 
@@ -414,7 +414,7 @@ Module ATMEL_ISP
             Höhe = AVR.FLASH >> 8
         End If
 
-        For Block16 As Integer = 0 To (CInt(AVR.FLASH - 1)) >> 16
+        For Block16 As Integer = 0 To (AVR.FLASH - 1) >> 16
             For Block32k As Integer = 0 To Höhe - 1
 
                 OutBufferPointer = 0
@@ -437,7 +437,7 @@ Module ATMEL_ISP
                     ' high-byte answer queued first.
                     AVR.FLASHBuffer(Block16 * 65536 + Block32k * 256 + Z) = CUShort(AT_Get_Next_Answer(InBufferPointer) * 256 + AT_Get_Next_Answer(InBufferPointer))
                 Next
-                AVR_FTDI.Fortschritt.Value = CInt(Block16 * 256 + Block32k + 1)
+                AVR_FTDI.Fortschritt.Value = Block16 * 256 + Block32k + 1
 
                 DumpFlash(Block16 * 65536 + Block32k * 256, 255, AVR.FLASHBuffer)
             Next
@@ -798,7 +798,7 @@ Module ATMEL_ISP
         If AVR.EEPROM > 512 Then
             'Balkengrafik initialisieren 
             AVR_FTDI.Fortschritt.Value = 0
-            AVR_FTDI.Fortschritt.Maximum = CInt(AVR.EEPROM)
+            AVR_FTDI.Fortschritt.Maximum = AVR.EEPROM
             For Z = 0 To AVR.EEPROM - 1 Step 512
                 OutBufferPointer = 0
                 InBufferPointer = 0
@@ -814,7 +814,7 @@ Module ATMEL_ISP
                     AVR.EEPROMBuffer(Z + I) = AT_Get_Next_Answer(InBufferPointer)
                 Next
 
-                AVR_FTDI.Fortschritt.Value = CInt(Z + 512)
+                AVR_FTDI.Fortschritt.Value = Z + 512
                 DumpEEProm(Z, 511, AVR.EEPROMBuffer)
             Next
 
@@ -1420,7 +1420,7 @@ Module ATMEL_ISP
         For UFFIndex = 1 To 6
             ItemIndex = 0
             Do
-                ItemString = AT_Get_Name("UFF" & Val(UFFIndex) & "_" & Val(ItemIndex))
+                ItemString = AT_Get_Name("UFF" & UFFIndex & "_" & ItemIndex)
                 If ItemString = "" Then Exit Do
 
                 UFFItem = AT_Get_UFF_Entry(ItemString)
@@ -2164,7 +2164,7 @@ Module ATMEL_ISP
                             AbsAdrH = AbsAdrH + Checksum1B + Checksum3B
 
                             'Daten erstellen
-                            Daten(BasisAdr + SeitenAdr + (J >> 1)) = CInt(Checksum3B * 256 + Checksum1B)
+                            Daten(BasisAdr + SeitenAdr + (J >> 1)) = Checksum3B * 256 + Checksum1B
                         Next
 
                         'Lese Checksumme

@@ -61,7 +61,7 @@ Public Class FT232R
         A = InStr(Me.CB_Devices.Text, "Dev_")
         B = InStr(Me.CB_Devices.Text, " USB_")
         SelectDev = CInt(Val(Mid(CB_Devices.Text, A + 4, B - A - 4)))
-        USBPort = CInt((Val(Mid$(Me.CB_Devices.Text, B + 5, InStr(Me.CB_Devices.Text, ":") - B - 5))))
+        USBPort = CInt(Val(Mid$(Me.CB_Devices.Text, B + 5, InStr(Me.CB_Devices.Text, ":") - B - 5)))
         OpendDescription = devInfo(SelectDev).Description
         Beschreibung.Text = devInfo(SelectDev).Description
         Seriennummer.Text = devInfo(SelectDev).SerialNumber
@@ -108,7 +108,7 @@ Public Class FT232R
         A = InStr(Me.CB_Devices.Text, "Dev_")
         B = InStr(Me.CB_Devices.Text, " USB_")
         SelectDev = CInt(Val(Mid(CB_Devices.Text, A + 4, B - A - 4)))
-        USBPort = CInt((Val(Mid$(Me.CB_Devices.Text, B + 5, InStr(Me.CB_Devices.Text, ":") - B - 5))))
+        USBPort = CInt(Val(Mid$(Me.CB_Devices.Text, B + 5, InStr(Me.CB_Devices.Text, ":") - B - 5)))
         OpendDescription = devInfo(SelectDev).Description
         Beschreibung.Text = devInfo(SelectDev).Description
         Seriennummer.Text = devInfo(SelectDev).SerialNumber
@@ -259,7 +259,7 @@ Public Class FT232R
         Action.VCC = CB_VCC.Text
         Action.CLK6 = CB_CLK_6.Text
         Action.CLK12 = CB_CLK_12.Text
-        If CB_Reconfig.Checked = "True" Then Action.Reconfig = True Else Action.Reconfig = False
+        If CB_Reconfig.Checked = True Then Action.Reconfig = True Else Action.Reconfig = False
         ' A template with the current name is replaced, and the new copy goes to the end of the
         ' list, so the saved order changes.
         For i = 0 To Tpls.Count - 1
