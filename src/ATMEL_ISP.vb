@@ -2078,9 +2078,7 @@ Module ATMEL_ISP
 
         AVR_FTDI.Fortschritt.Value = 0
         Intel_ReadWord = False
-        If Not My.Computer.FileSystem.FileExists(Datei) Then
-
-        Else
+        If My.Computer.FileSystem.FileExists(Datei) Then
             Dateiinhalt = My.Computer.FileSystem.ReadAllText(Datei, System.Text.Encoding.Default)
             Dateiinhalt = UCase(Dateiinhalt)
             AVR_FTDI.Fortschritt.Maximum = Len(Dateiinhalt)
@@ -2223,9 +2221,7 @@ Module ATMEL_ISP
 
         AVR_FTDI.Fortschritt.Value = 0
         Intel_ReadByte = False
-        If Not My.Computer.FileSystem.FileExists(Datei) Then
-
-        Else
+        If My.Computer.FileSystem.FileExists(Datei) Then
             Dateiinhalt = My.Computer.FileSystem.ReadAllText(Datei, System.Text.Encoding.Default)
             Dateiinhalt = UCase(Dateiinhalt)
             AVR_FTDI.Fortschritt.Maximum = Len(Dateiinhalt)

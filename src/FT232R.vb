@@ -50,7 +50,6 @@ Public Class FT232R
         If CB_Devices.Items.Count = 0 Then
             MsgBox("Es kann kein FT232R gefunden werden !" & vbCrLf & "Bitte Hardware prüfen !")
             End
-        Else
         End If
         ' If no entry matches the last description, the first FT232R found is preselected.
         If CB_Devices.Text = "" Then CB_Devices.Text = CB_Devices.Items(0).ToString
@@ -343,7 +342,6 @@ Public Class FT232R
             MsgBox("!!!! Panischer Abbruch !!!!" & vbCrLf & "Der gewählte FT232R kann nicht geöffnet werden !" & vbCrLf & OpendDescription)
             FT_Open = False
             Me.Close()
-        Else
         End If
     End Function
 
@@ -449,7 +447,6 @@ Public Class FT232R
         Pos = InStr(TplBuffer, Key)
         If Pos = 0 Then
             Return Name
-        Else
         End If
         Pos = Pos + Len(Key)
         ' Pos is 1-based from InStr but TplBuffer(i) is 0-based, so Pos + Len(Key) points at the
