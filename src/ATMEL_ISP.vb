@@ -2068,8 +2068,8 @@ Module ATMEL_ISP
         Dim J As Integer
         Dim Dateiinhalt As String
 
-        Dim AbsAdr, AbsAdrH, DataLen As Integer
-        Dim Pos As String
+        Dim AbsAdr, Summe, DataLen As Integer
+        Dim RecordType As String
         Dim Checksum3B As Byte
         Dim Checksum1B As Byte
         Dim BasisAdr As Integer
@@ -2127,10 +2127,10 @@ Module ATMEL_ISP
 
 
                     'Lese welche Art von Befehl
-                    Pos = Mid(Dateiinhalt, AbsAdr + 7, 2)
+                    RecordType = Mid(Dateiinhalt, AbsAdr + 7, 2)
                     ' Mid positions are 1-based: AbsAdr is the ":", +1 the length, +3 and +5 the
                     ' address high and low, +7 the type, +9 the data.
-                    If Pos = "00" Then
+                    If RecordType = "00" Then
                         'Befehl für Daten lesen machen
                         'Lese die Empfangene Länge
                         DataLen = CInt(Val("&H" & Mid(Dateiinhalt, AbsAdr + 1, 2)))
@@ -2138,10 +2138,10 @@ Module ATMEL_ISP
                         'Ermittle die AVR Adresse
                         Checksum1B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 5, 2)))
                         Checksum3B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 3, 2)))
-                        ' AbsAdrH adds up every byte of the record, including its checksum; a
+                        ' Summe adds up every byte of the record, including its checksum; a
                         ' valid record sums to a multiple of 256. The byte address is halved into
                         ' a word index, so address 0124h becomes word 0092h.
-                        AbsAdrH = DataLen + Checksum1B + Checksum3B
+                        Summe = DataLen + Checksum1B + Checksum3B
 
                         'Ermittle die EEPROM Adresse des Anfangs
                         SeitenAdr = Checksum3B * 128 + (Checksum1B >> 1)
@@ -2159,15 +2159,15 @@ Module ATMEL_ISP
                             ' Bytes come in pairs; the first of each pair is the low byte of the
                             ' word.
                             Checksum3B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 11 + J * 2, 2)))
-                            AbsAdrH = AbsAdrH + Checksum1B + Checksum3B
+                            Summe = Summe + Checksum1B + Checksum3B
 
                             'Daten erstellen
                             Daten(BasisAdr + SeitenAdr + (J >> 1)) = Checksum3B * 256 + Checksum1B
                         Next
 
                         'Lese Checksumme
-                        AbsAdrH = AbsAdrH + CInt(Val("&H" & Mid(Dateiinhalt, AbsAdr + 9 + DataLen * 2, 2)))
-                    ElseIf Pos = "01" Then
+                        Summe = Summe + CInt(Val("&H" & Mid(Dateiinhalt, AbsAdr + 9 + DataLen * 2, 2)))
+                    ElseIf RecordType = "01" Then
                         If Mid(Dateiinhalt, AbsAdr, 11) = ":00000001FF" Then
                             'Ende des Befehls
                             Intel_ReadWord = True
@@ -2176,14 +2176,14 @@ Module ATMEL_ISP
 
                             Exit Do
                         End If
-                    ElseIf Pos = "02" Then
+                    ElseIf RecordType = "02" Then
                         'Neue Adresse wird gesetzt
-                        AbsAdrH = 4
+                        Summe = 4
                         ' A segment record contributes its length 2 and type 2 to the checksum,
                         ' hence the start value 4.
                         Checksum1B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 9, 2)))
                         Checksum3B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 11, 2)))
-                        AbsAdrH = AbsAdrH + Checksum1B + Checksum3B + Val("&H" & Mid(Dateiinhalt, AbsAdr + 13, 2))
+                        Summe = Summe + Checksum1B + Checksum3B + Val("&H" & Mid(Dateiinhalt, AbsAdr + 13, 2))
 
                         BasisAdr = Checksum1B * 2048 + Checksum3B * 8
 
@@ -2194,7 +2194,7 @@ Module ATMEL_ISP
                     End If
 
                     'Prüfe ob Checksumme korrekt ist
-                    If (AbsAdrH Mod 256) <> 0 Then
+                    If (Summe Mod 256) <> 0 Then
                         Exit Do
                     End If
 
@@ -2211,8 +2211,8 @@ Module ATMEL_ISP
         Dim Dateiinhalt As String
 
         'Schnibbel File
-        Dim AbsAdr, AbsAdrH, DataLen As Integer
-        Dim Pos As String
+        Dim AbsAdr, Summe, DataLen As Integer
+        Dim RecordType As String
         Dim Checksum3B As Byte
         Dim Checksum1B As Byte
         Dim BasisAdr As Integer
@@ -2268,8 +2268,8 @@ Module ATMEL_ISP
 
 
                     'Lese welche Art von Befehl
-                    Pos = Mid(Dateiinhalt, AbsAdr + 7, 2)
-                    If Pos = "00" Then
+                    RecordType = Mid(Dateiinhalt, AbsAdr + 7, 2)
+                    If RecordType = "00" Then
                         'Befehl für Daten lesen machen
                         'Lese die Empfangene Länge
                         DataLen = CInt(Val("&H" & Mid(Dateiinhalt, AbsAdr + 1, 2)))
@@ -2277,7 +2277,7 @@ Module ATMEL_ISP
                         'Ermittle die AVR Adresse
                         Checksum1B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 5, 2)))
                         Checksum3B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 3, 2)))
-                        AbsAdrH = DataLen + Checksum1B + Checksum3B
+                        Summe = DataLen + Checksum1B + Checksum3B
 
                         'Ermittle die EEPROM Adresse des Anfangs
                         SeitenAdr = Checksum3B * 256 + Checksum1B
@@ -2292,15 +2292,15 @@ Module ATMEL_ISP
                         For J = 0 To DataLen - 1
                             'Ermittle die AVR Adresse
                             Checksum1B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 9 + J * 2, 2)))
-                            AbsAdrH = AbsAdrH + Checksum1B
+                            Summe = Summe + Checksum1B
 
                             'Daten erstellen
                             Daten(BasisAdr + SeitenAdr + J) = Checksum1B
                         Next
 
                         'Lese Checksumme
-                        AbsAdrH = AbsAdrH + CInt(Val("&H" & Mid(Dateiinhalt, AbsAdr + 9 + DataLen * 2, 2)))
-                    ElseIf Pos = "01" Then
+                        Summe = Summe + CInt(Val("&H" & Mid(Dateiinhalt, AbsAdr + 9 + DataLen * 2, 2)))
+                    ElseIf RecordType = "01" Then
                         If Mid(Dateiinhalt, AbsAdr, 11) = ":00000001FF" Then
                             'Ende des Befehls
                             Intel_ReadByte = True
@@ -2308,12 +2308,12 @@ Module ATMEL_ISP
                             AVR_FTDI.Fortschritt.Refresh()
                             Exit Do
                         End If
-                    ElseIf Pos = "02" Then
+                    ElseIf RecordType = "02" Then
                         'Neue Adresse wird gesetzt
-                        AbsAdrH = 4
+                        Summe = 4
                         Checksum1B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 9, 2)))
                         Checksum3B = CByte(Val("&H" & Mid(Dateiinhalt, AbsAdr + 11, 2)))
-                        AbsAdrH = AbsAdrH + Checksum1B + Checksum3B + Val("&H" & Mid(Dateiinhalt, AbsAdr + 13, 2))
+                        Summe = Summe + Checksum1B + Checksum3B + Val("&H" & Mid(Dateiinhalt, AbsAdr + 13, 2))
 
                         BasisAdr = Checksum1B * 4096 + Checksum3B * 16
                     Else
@@ -2322,7 +2322,7 @@ Module ATMEL_ISP
                     End If
 
                     'Prüfe ob Checksumme korrekt ist
-                    If (AbsAdrH Mod 256) <> 0 Then
+                    If (Summe Mod 256) <> 0 Then
                         Exit Do
                     End If
 
