@@ -6,7 +6,7 @@ Imports AVR_FTDI_ISP_Prog.Session
 ''' process with the stand-in's two adapters.
 ''' </summary>
 Public Class AdapterDialogTests
-    ' Job 24: both adapters listed with description and serial number; a pin taken by one signal
+    ' Both adapters listed with description and serial number; a pin taken by one signal
     ' leaves the other lists; Aktiviren waits for MISO, MOSI, SCK and Reset.
     <Fact>
     Public Sub ListsAdaptersAndKeepsPinsApart()
@@ -36,7 +36,7 @@ Public Class AdapterDialogTests
                       "False|True", "False", "True"}, Seen.ToArray())
     End Sub
 
-    ' Job 25: choosing a template fills its pins; where its identification differs the user is
+    ' Choosing a template fills its pins; where its identification differs the user is
     ' asked, and Abbrechen keeps the adapter's.
     <Fact>
     Public Sub ChoosingTemplateFillsPinsAndAsks()
@@ -56,7 +56,7 @@ Public Class AdapterDialogTests
         Assert.StartsWith("Die Templatedaten, weichen von der Identifikation", Messages.Last())
     End Sub
 
-    ' Job 25, saving: a new template needs a name that is not empty and not taken; it is saved to
+    ' Saving: a new template needs a name that is not empty and not taken; it is saved to
     ' Data.tpl, activated, and the output mask set.
     <Fact>
     Public Sub NewTemplateNeedsUnusedName()
@@ -81,7 +81,7 @@ Public Class AdapterDialogTests
         Assert.Contains("Connect OK !", Right(InfoText(), 20))
     End Sub
 
-    ' Job 26: Abbrechen reopens the previous adapter.
+    ' Abbrechen reopens the previous adapter.
     <Fact>
     Public Sub CancelReopensPreviousAdapter()
         Connect()
@@ -93,7 +93,7 @@ Public Class AdapterDialogTests
         Assert.Equal(Connects + 1, InfoText().Split({"Connect OK !"}, StringSplitOptions.None).Length)
     End Sub
 
-    ' Job 28: where the project's adapter is missing, the chosen adapter is the one opened, with
+    ' Where the project's adapter is missing, the chosen adapter is the one opened, with
     ' the device's identification (Button2).
     <Fact>
     Public Sub ChosenAdapterIsOpened()

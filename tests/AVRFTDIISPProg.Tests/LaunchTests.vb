@@ -9,7 +9,7 @@ Public Class LaunchTests
     Private Const MessageBox As String = "AVR FTDI ISP-Prog"
     Private ReadOnly StdTemplate As String = Session.StdTemplate
 
-    ' Job 1 (and 24): a start without arguments shows the main window and the adapter dialog with
+    ' A start without arguments shows the main window and the adapter dialog with
     ' the stand-in's FT232R; choosing the template with another serial number and keeping the
     ' adapter's (Abbrechen) saves the adapter's identification.
     <Fact>
@@ -26,7 +26,7 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 2: as administrator the first start registers the .fuses association (its key there
+    ' As administrator the first start registers the .fuses association (its key there
     ' already, without UserChoice) and two tools in each AVR Studio; a second start adds none.
     <Fact>
     Public Sub FirstStartRegistersOnce()
@@ -62,7 +62,7 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 3: a .fuses file is replayed without dialogs: the flash fuses are set (here EESAVE,
+    ' A .fuses file is replayed without dialogs: the flash fuses are set (here EESAVE,
     ' so the erase keeps the EEPROM), the chip erased, EEPROM and flash written; closing restores
     ' the fuses.
     <Fact>
@@ -86,7 +86,7 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 4: an AVR Studio 4 project asks the adapter and fuse dialogs, writes blink.fuses and
+    ' An AVR Studio 4 project asks the adapter and fuse dialogs, writes blink.fuses and
     ' flashes.
     <Fact>
     Public Sub StudioFourProjectAsksAndFlashes()
@@ -104,7 +104,7 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 5: an AVR Studio 5 project: the first Compile Include names the files, <avrdevice> the
+    ' An AVR Studio 5 project: the first Compile Include names the files, <avrdevice> the
     ' part, the configuration folder with the newest hex is taken; the saved .fuses is replayed.
     <Fact>
     Public Sub StudioFiveProjectTakesNewestConfiguration()
@@ -121,7 +121,7 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 6: "Clean" drops the saved .fuses and asks the settings again.
+    ' "Clean" drops the saved .fuses and asks the settings again.
     <Fact>
     Public Sub CleanAsksSettingsAgain()
         Using Run As New Launch()
@@ -139,7 +139,7 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 7: wrong launches end in a message, not in a crash; a file that is no .fuses or .aps
+    ' Wrong launches end in a message, not in a crash; a file that is no .fuses or .aps
     ' closes the program.
     <Fact>
     Public Sub WrongLaunchesShowAMessage()
@@ -164,7 +164,7 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 26: "Abbrechen" in the adapter dialog without a previous adapter ends the program.
+    ' "Abbrechen" in the adapter dialog without a previous adapter ends the program.
     <Fact>
     Public Sub CancelWithoutAdapterEndsProgram()
         Using Run As New Launch()
@@ -175,7 +175,7 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 28: the project's adapter is there twice; "Komplet Abbrechen" in the adapter choice ends
+    ' The project's adapter is there twice; "Komplet Abbrechen" in the adapter choice ends
     ' the program before anything reaches the target.
     <Fact>
     Public Sub CompleteCancelEndsProgram()
@@ -189,7 +189,7 @@ Public Class LaunchTests
         End Using
     End Sub
 
-    ' Job 27: without an FT232R the program says so and closes.
+    ' Without an FT232R the program says so and closes.
     <Fact>
     Public Sub NoAdapterClosesProgram()
         Using Run As New Launch()

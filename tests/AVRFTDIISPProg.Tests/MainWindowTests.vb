@@ -5,11 +5,11 @@ Imports AVR_FTDI_ISP_Prog.Session
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The main window's jobs, clicked through in this process with the stand-in's ATmega8.
+''' The main window, clicked through in this process with the stand-in's ATmega8.
 ''' </summary>
 Public Class MainWindowTests
 
-    ' Job 8 (and Aktivate_Template): "o" reselects the adapter; the template's pins show in the
+    ' Aktivate_Template: "o" reselects the adapter; the template's pins show in the
     ' main window, its CBUS clock is programmed into the adapter and the target answers.
     <Fact>
     Public Sub ReselectAdapterShowsPinsAndConnects()
@@ -25,7 +25,7 @@ Public Class MainWindowTests
         OpenTarget()
     End Sub
 
-    ' Job 9: the target opens as ATmega8 with its fuse, lock and calibration bytes.
+    ' The target opens as ATmega8 with its fuse, lock and calibration bytes.
     <Fact>
     Public Sub OpenTargetReadsSignatureAndFuses()
         OpenTarget()
@@ -36,7 +36,7 @@ Public Class MainWindowTests
         Assert.Equal(&HA7, CInt(ATMEL_ISP.AVR.VolCalib0))
     End Sub
 
-    ' Job 9, its failures: a target that does not answer (MISO and MOSI swapped) and an unknown
+    ' Opening fails: a target that does not answer (MISO and MOSI swapped) and an unknown
     ' signature end in a message, the target stays closed.
     <Fact>
     Public Sub OpenTargetFailures()
@@ -58,8 +58,8 @@ Public Class MainWindowTests
         Assert.False(Read(Function() Main.AVR_Fuses.Visible))
     End Sub
 
-    ' Job 10 (and the ATmega8 description file): named boxes, SPIEN and RSTDISBL locked, the
-    ' calibration bytes, and in each preset list the entry that matches the fuses read.
+    ' The fuse dialog with the ATmega8 description file: named boxes, SPIEN and RSTDISBL locked,
+    ' the calibration bytes, and in each preset list the entry that matches the fuses read.
     <Fact>
     Public Sub FuseDialogShowsNamedBitsCalibrationAndPresets()
         OpenTarget()
@@ -85,7 +85,7 @@ Public Class MainWindowTests
         Assert.Equal("Interner RC 1 MHz|Brown-out aus|Bootbereich 1024 Worte|Kein Speicherschutz|False", Seen("UFF"))
     End Sub
 
-    ' Job 10, the presets both ways: a chosen preset sets exactly its bits' boxes; a changed box
+    ' The presets both ways: a chosen preset sets exactly its bits' boxes; a changed box
     ' shows the preset that now matches, "Unbekannt" where none does.
     <Fact>
     Public Sub PresetsFollowCheckboxesBothWays()
@@ -113,7 +113,7 @@ Public Class MainWindowTests
         Assert.Equal({"Interner RC 8 MHz", "Brown-out 2,7 V", "Unbekannt"}, Shown.ToArray())
     End Sub
 
-    ' Jobs 10 and 20: "Fuses After Dialog >>" takes the boxes, Set and Close writes them and they
+    ' "Fuses After Dialog >>" takes the boxes, Set and Close writes them and they
     ' read back; "All Lines off" restores the final set once and offers "AVR öffnen" again. A
     ' lock bit the chip lacks does not read back: message, the dialog stays open, the speed kept.
     <Fact>
@@ -155,7 +155,7 @@ Public Class MainWindowTests
             End Sub)
     End Sub
 
-    ' Job 10, the speed check: below 500 kHz it asks, and Cancel keeps the dialog open.
+    ' The speed check: below 500 kHz it asks, and Cancel keeps the dialog open.
     <Fact>
     Public Sub LowSpeedAsks()
         OpenTarget()
@@ -172,7 +172,7 @@ Public Class MainWindowTests
         Assert.StartsWith("Es ist eine sehr niedrige Programmiergeschwindigkeit gewählt", Messages.Last())
     End Sub
 
-    ' Job 11: "AVR Erase" blanks the flash.
+    ' "AVR Erase" blanks the flash.
     <Fact>
     Public Sub EraseBlanksFlash()
         Unlock()
@@ -183,7 +183,7 @@ Public Class MainWindowTests
         Assert.Equal(&HFFFF, CInt(ATMEL_ISP.AVR.FLASHBuffer(3)))
     End Sub
 
-    ' Job 12: "AVR-FLASH lesen" fills the buffer from the target and dumps it.
+    ' "AVR-FLASH lesen" fills the buffer from the target and dumps it.
     <Fact>
     Public Sub ReadFlashFillsBufferAndDump()
         Unlock()
@@ -194,7 +194,7 @@ Public Class MainWindowTests
         Assert.Contains("00000: 940C 0034 940C 4711 FFFF", InfoText())
     End Sub
 
-    ' Job 13: "AVR-EEPROM lesen" fills the buffer from the target and dumps it.
+    ' "AVR-EEPROM lesen" fills the buffer from the target and dumps it.
     <Fact>
     Public Sub ReadEEPROMFillsBufferAndDump()
         Unlock()
@@ -206,7 +206,7 @@ Public Class MainWindowTests
         Assert.Contains("00000: 11 22 33 44 FF", InfoText())
     End Sub
 
-    ' Job 14: a .hex is loaded and the settings are saved beside it; a bad file is refused.
+    ' A .hex is loaded and the settings are saved beside it; a bad file is refused.
     <Fact>
     Public Sub LoadFlashFileSavesSettingsBeside()
         Unlock()
@@ -219,7 +219,7 @@ Public Class MainWindowTests
         Assert.False(Read(Function() Main.FLASHData.Visible Or Main.AVR_FLASHwrite.Visible))
     End Sub
 
-    ' Job 15: an .eep is loaded; a bad file is refused.
+    ' An .eep is loaded; a bad file is refused.
     <Fact>
     Public Sub LoadEEPROMFile()
         Unlock()
@@ -230,7 +230,7 @@ Public Class MainWindowTests
         Assert.Equal("Fehlerhaftes EEPROM-File !", Messages.Last())
     End Sub
 
-    ' Job 16: "Puffer > AVR-FLASH" writes page by page and verifies.
+    ' "Puffer > AVR-FLASH" writes page by page and verifies.
     <Fact>
     Public Sub WriteFlashVerifies()
         Unlock()
@@ -241,7 +241,7 @@ Public Class MainWindowTests
         Assert.Equal(&H1357, CInt(ATMEL_ISP.AVR.FLASHBuffer(3)))
     End Sub
 
-    ' Job 16, the verify failure: flash written over without an erase, and word-wise writing
+    ' The verify failure: flash written over without an erase, and word-wise writing
     ' (FLASHblock = 0) into the paged ATmega8, stop with "Fehler beim Schreiben".
     <Fact>
     Public Sub WriteFlashMismatchStops()
@@ -258,7 +258,7 @@ Public Class MainWindowTests
             End Sub)
     End Sub
 
-    ' Job 17: "Puffer > AVR-EEPROM" writes byte by byte, and page by page where the description
+    ' "Puffer > AVR-EEPROM" writes byte by byte, and page by page where the description
     ' names EEPROMblock, and verifies.
     <Fact>
     Public Sub WriteEEPROMVerifies()
@@ -276,7 +276,7 @@ Public Class MainWindowTests
             End Sub)
     End Sub
 
-    ' Job 18: the flash buffer saved as Intel HEX reads back the same.
+    ' The flash buffer saved as Intel HEX reads back the same.
     <Fact>
     Public Sub SaveFlashBuffer()
         Unlock()
@@ -288,7 +288,7 @@ Public Class MainWindowTests
         Assert.Equal(ATMEL_ISP.AVR.FLASHBuffer, Again)
     End Sub
 
-    ' Job 19: the EEPROM buffer saved as Intel HEX reads back the same.
+    ' The EEPROM buffer saved as Intel HEX reads back the same.
     <Fact>
     Public Sub SaveEEPROMBuffer()
         Unlock()
@@ -300,7 +300,7 @@ Public Class MainWindowTests
         Assert.Equal(ATMEL_ISP.AVR.EEPROMBuffer, Again)
     End Sub
 
-    ' Job 21: the speed calibration starts from the defaults and leaves the adapter usable.
+    ' The speed calibration starts from the defaults and leaves the adapter usable.
     <Fact>
     Public Sub SpeedCalibrationResetsFactors()
         Connect()
@@ -313,7 +313,7 @@ Public Class MainWindowTests
         Assert.True(Read(Function() Main.AVR_Fuses.Visible))
     End Sub
 
-    ' Job 22: the links hand their URL to the system (Process.Start). Mono first looks for the
+    ' The links hand their URL to the system (Process.Start). Mono first looks for the
     ' URL as a program path from the current folder; a script planted there records the call.
     <Fact>
     Public Sub LinksHandTheirUrlToTheSystem()
@@ -341,7 +341,7 @@ Public Class MainWindowTests
         End Try
     End Sub
 
-    ' Job 23 (and Aktivate_Template with Reconfig): a template whose description differs
+    ' Aktivate_Template with Reconfig: a template whose description differs
     ' reprograms the adapter; closing the main window restores the fuses and the adapter's EEPROM,
     ' and closes the port.
     <Fact>
@@ -364,7 +364,7 @@ Public Class MainWindowTests
         Assert.Equal(Adapter1, Devices()(0))
     End Sub
 
-    ' Jobs 8 and 23: the adapter that a Reconfig template reprogrammed, chosen and activated
+    ' The adapter that a Reconfig template reprogrammed, chosen and activated
     ' again, still gets its first EEPROM back on closing.
     <Fact>
     Public Sub ReselectedAdapterIsRestoredToItsFirstEEPROM()

@@ -4,10 +4,10 @@ Imports AVR_FTDI_ISP_Prog.Project
 Imports AVR_FTDI_ISP_Prog.Session
 
 ''' <summary>
-''' The rules the jobs rest on, through the program's own functions.
+''' The rules the program rests on, through its own functions.
 ''' </summary>
 Public Class RuleTests
-    ' Intel HEX (jobs 14 to 19): written and read back the same; a segment record moves the data
+    ' Intel HEX: written and read back the same; a segment record moves the data
     ' (segment 0010h to word 80h); a bad checksum, a missing end record and a file larger than the
     ' part are refused.
     <Fact>
@@ -39,7 +39,7 @@ Public Class RuleTests
         Assert.EndsWith("!!! FLASH-File ist größer als der AVR-Speicher !!!", InfoText().TrimEnd())
     End Sub
 
-    ' CheckDev (jobs 3 to 7): case does not count; a part in brackets may be dropped or taken.
+    ' CheckDev: case does not count; a part in brackets may be dropped or taken.
     <Fact>
     Public Sub DeviceNameRules()
         Start()
@@ -74,7 +74,7 @@ Public Class RuleTests
         Assert.Equal("RXD (D1)", Read(Function() Forms.FT232R.Tpl_Get_Name("MISO")))
     End Sub
 
-    ' The .fuses file (jobs 3 and 14): every key AVR_FTDI_Shown replays is written by WriteFuses
+    ' The .fuses file: every key AVR_FTDI_Shown replays is written by WriteFuses
     ' with the value in use.
     <Fact>
     Public Sub FusesFileHoldsEveryReplayedKey()
