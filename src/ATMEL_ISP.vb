@@ -1,5 +1,3 @@
-Imports Microsoft.VisualBasic.FileIO.FileSystem
-
 Module ATMEL_ISP
 
     'Global Konstanten

@@ -14,7 +14,7 @@ Public Class FT232Select
         FT_Serial_fuses.Text = FT232R.TplEntry.FT232RSeriennummer
         CB_Devices.Items.Clear()
         FT_Device.GetNumberOfDevices(devcount)
-        Dim ftdiDeviceList((devcount)) As FTDI.FT_DEVICE_INFO_NODE
+        Dim ftdiDeviceList(devcount) As FTDI.FT_DEVICE_INFO_NODE
         FT_Device.GetDeviceList(ftdiDeviceList)
         Dim NoSerial As Boolean = True
         Dim i As Integer
@@ -66,7 +66,7 @@ Public Class FT232Select
     End Sub
 
     Private Sub CB_Devices_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles CB_Devices.SelectedIndexChanged
-        Dim ftdiDeviceList((devcount)) As FTDI.FT_DEVICE_INFO_NODE
+        Dim ftdiDeviceList(devcount) As FTDI.FT_DEVICE_INFO_NODE
         FT_Device.GetDeviceList(ftdiDeviceList)
         For zi = 0 To (devcount - 1)
             If ftdiDeviceList(zi).Type = FTDI.FT_DEVICE.FT_DEVICE_232R Then
