@@ -40,8 +40,6 @@ Public Class FuseMap
 
     Private Sub FuseOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FuseOK.Click
 
-        Dim Flash As Byte
-
         ' ComboBox1 holds the ISP speed in kHz. The text is converted to a number, and below 500
         ' the user must confirm, or the dialog stays open.
         If ComboBox1.Text < 500 Then
@@ -54,8 +52,7 @@ Public Class FuseMap
         End If
 
 
-        Flash = SetFlashFuse()
-        Select Case Flash
+        Select Case SetFlashFuse()
             ' 0: the fuses match. Only this path stores the chosen speed.
             Case 0
                 AT_Speed = ComboBox1.Text
