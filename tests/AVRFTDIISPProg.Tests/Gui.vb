@@ -164,8 +164,14 @@ Friend Module Gui
             If Handler Is Nothing Then Handler = Sub(M) MessageButtons(M).First(Function(B) B IsNot Nothing).PerformClick()
         End If
         If Handler Is Nothing Then Exit Sub
-        ' Dialogs are shown again as the same instance, message boxes are new ones.
-        If IsMessage(F) Then Seen.Add(F)
+        ' Dialogs are shown again as the same instance, message boxes are new ones. Mono finalizes
+        ' the kept message boxes when the process ends, and one with an owner then lays out that
+        ' owner after GDI+ has shut down, which ends the runner with an error: they are never
+        ' finalized.
+        If IsMessage(F) Then
+            Seen.Add(F)
+            GC.SuppressFinalize(F)
+        End If
         Host.BeginInvoke(Handler, F)
     End Sub
 End Module
